@@ -86,13 +86,13 @@ Module APICMCModule
 
         logMessage = "Search Guest List : SearchText = " & searchText
         Select Case searchType
-            Case GlobalVariable.searchGuestType.rmNum
+            Case GlobalVariable.searchGuestType.RoomNumber
                 logMessage &= " : By RoomNumber"
             Case GlobalVariable.searchGuestType.guestName
                 logMessage &= " : By GuestName"
-            Case GlobalVariable.searchGuestType.Arrival
+            Case GlobalVariable.searchGuestType.ArrivalDate
                 logMessage &= " : By ArrivalDate"
-            Case GlobalVariable.searchGuestType.departure
+            Case GlobalVariable.searchGuestType.DepartureDate
                 logMessage &= " : By DepartureDate"
         End Select
         WriteDataToLogFile(logMessage)
@@ -112,13 +112,13 @@ Module APICMCModule
         apiGuestRequestObj.params.Add(searchParamObj)
         ' An unlisted searchType leaves field unset, and the request is still sent.
         Select Case searchType
-            Case GlobalVariable.searchGuestType.rmNum
+            Case GlobalVariable.searchGuestType.RoomNumber
                 searchParamObj.field = "RoomNumber"
             Case GlobalVariable.searchGuestType.guestName
                 searchParamObj.field = "Name"
-            Case GlobalVariable.searchGuestType.Arrival
+            Case GlobalVariable.searchGuestType.ArrivalDate
                 searchParamObj.field = "Arrival"
-            Case GlobalVariable.searchGuestType.departure
+            Case GlobalVariable.searchGuestType.DepartureDate
                 searchParamObj.field = "Departure"
         End Select
         ' searchText is sent as typed, with no date conversion, even for Arrival and Departure.

@@ -5,7 +5,7 @@ Class LinkComancheSQL
         Dim sFieldName As String
         Dim sConditionTextStart As String
         Select Case searchType
-            Case GlobalVariable.searchGuestType.RoomNo
+            Case GlobalVariable.searchGuestType.RoomNumber
                 If isPartial = True Then
                     sConditionTextStart = " AND g.room Like '%" & ReplaceSuitableStringForSQL(searchText) & "%' "
                 Else
@@ -19,10 +19,10 @@ Class LinkComancheSQL
                     sConditionTextStart = " AND ((g.first = '" & ReplaceSuitableStringForSQL(searchText) & "') OR (g.last = '" & ReplaceSuitableStringForSQL(searchText) & "')) "
                 End If
                 sFieldName = "g.first,g.last"
-            Case GlobalVariable.searchGuestType.CheckIn
+            Case GlobalVariable.searchGuestType.ArrivalDate
                 sConditionTextStart = " AND g.arrive = " & searchText
                 sFieldName = "g.arrive"
-            Case GlobalVariable.searchGuestType.CheckOut
+            Case GlobalVariable.searchGuestType.DepartureDate
                 sConditionTextStart = " AND g.depart = " & searchText
                 sFieldName = "g.depart"
             Case Else
@@ -43,21 +43,21 @@ Class LinkComancheSQL
         Dim sFieldName As String
         Dim sConditionTextStart As String
         Select Case searchType
-            Case GlobalVariable.searchARAccountType.mst_arno
+            Case GlobalVariable.searchARAccountType.ARNo
                 If isPartial = True Then
                     sConditionTextStart = " AND mst_arno Like '%" & ReplaceSuitableStringForSQL(searchText) & "%' "
                 Else
                     sConditionTextStart = " AND mst_arno = '" & ReplaceSuitableStringForSQL(searchText) & "' "
                 End If
                 sFieldName = "mst_arno"
-            Case GlobalVariable.searchARAccountType.mst_name
+            Case GlobalVariable.searchARAccountType.Name
                 If isPartial = True Then
                     sConditionTextStart = " AND mst_name Like '%" & ReplaceSuitableStringForSQL(searchText) & "%' "
                 Else
                     sConditionTextStart = " AND mst_name = '" & ReplaceSuitableStringForSQL(searchText) & "' "
                 End If
                 sFieldName = "mst_name"
-            Case GlobalVariable.searchARAccountType.mst_tel
+            Case GlobalVariable.searchARAccountType.Telephone
                 If isPartial = True Then
                     sConditionTextStart = " AND mst_tel Like '%" & ReplaceSuitableStringForSQL(searchText) & "%' "
                 Else

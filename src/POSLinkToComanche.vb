@@ -819,10 +819,10 @@ Public Class POSLinkToComanche
             For i = 0 To dtOrderMajor.Rows.Count - 1
                 If IsDBNull(dtOrderMajor.Rows(i)("TranCode")) Then dtOrderMajor.Rows(i)("TranCode") = ""
                 ' An order row with no TranCode falls back to the shift's TranCode.
-                If dtOrderMajor(i)("TranCode") = "" Then dtOrderMajor(i)("TranCode") = dtShiftMapping.Rows(myShiftIndex)("TranCode")
+                If dtOrderMajor.Rows(i)("TranCode") = "" Then dtOrderMajor.Rows(i)("TranCode") = dtShiftMapping.Rows(myShiftIndex)("TranCode")
 
                 ReDim Preserve allTranCodeList(allTranCodeList.Length)
-                allTranCodeList(allTranCodeList.Length - 1) = dtOrderMajor(i)("TranCode")
+                allTranCodeList(allTranCodeList.Length - 1) = dtOrderMajor.Rows(i)("TranCode")
             Next
 
             dtActiveGuest = New DataTable
@@ -1024,7 +1024,7 @@ Public Class POSLinkToComanche
 
                 ' roomNoAmount starts as the payment amount. It is negated and made absolute again
                 ' further down, in that order.
-                roomNoAmount = dtPaymentMapping(i)("Amount")
+                roomNoAmount = dtPaymentMapping.Rows(i)("Amount")
 
                 If dtPaymentMapping.Rows(i)("IsCalculateVAT") = 1 Then
                     currentVATRecord = currentVATRecord + 1
