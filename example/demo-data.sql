@@ -1,5 +1,6 @@
--- Demo data for the example, dated today: one restaurant (shop 1), one paid bill of today paid in
--- cash and by a room charge to room 101, and the stock documents of today.
+-- Demo data for the example, dated today: one restaurant (shop 1) with three bills of today (1 paid
+-- in cash and by a room charge to room 101, 2 charged to a city-ledger AR account, 3 voided after
+-- it was paid in cash), and the stock documents of today.
 
 USE posdb;
 INSERT INTO PMSCMC_ConfigSetting (CMCIPAddress, CMCDBName, DBPortNo, UserName, Password, SendSaleToCMCType,
@@ -25,10 +26,16 @@ VALUES (8, 1, 0, 1, 'RC', 'Receipt', 0), (50, 1, 0, 1, 'SU', 'Sale usage', -1), 
 
 INSERT INTO OrderTransaction VALUES
   (1, 1, 1, CURDATE(), CURDATE() + INTERVAL 12 HOUR, CURDATE() + INTERVAL 12 HOUR + INTERVAL 40 MINUTE,
-   2, 7, 1, YEAR(CURDATE()), MONTH(CURDATE()), 8, 1, '', 7, 10);
-INSERT INTO OrderDetail VALUES (1, 1, 1, 101, 0, 1, 200, 0), (1, 1, 2, 111, 0, 1, 80, 0), (1, 1, 3, 201, 0, 1, 100, 0);
+   2, 7, 1, YEAR(CURDATE()), MONTH(CURDATE()), 8, 1, '', 7, 10),
+  (2, 1, 1, CURDATE(), CURDATE() + INTERVAL 19 HOUR, CURDATE() + INTERVAL 19 HOUR + INTERVAL 10 MINUTE,
+   2, 7, 2, YEAR(CURDATE()), MONTH(CURDATE()), 8, 1, 'EV-2211', 7, 10),
+  (3, 1, 1, CURDATE(), CURDATE() + INTERVAL 20 HOUR, CURDATE() + INTERVAL 20 HOUR + INTERVAL 5 MINUTE,
+   5, 7, 3, YEAR(CURDATE()), MONTH(CURDATE()), 8, 1, '', 7, 10);
+INSERT INTO OrderDetail VALUES (1, 1, 1, 101, 0, 1, 200, 0), (1, 1, 2, 111, 0, 1, 80, 0), (1, 1, 3, 201, 0, 1, 100, 0),
+  (2, 1, 1, 201, 0, 1, 100, 0), (3, 1, 1, 101, 0, 1, 200, 0);
 INSERT INTO PayDetail VALUES (1, 1, 1, 1, 250, 1, '', '', 0, 'Cash'),
-  (1, 1, 2, 1130, 197.26, 1, '101', '1001', 0, 'Mr John Smith');
+  (1, 1, 2, 1130, 197.26, 1, '101', '1001', 0, 'Mr John Smith'),
+  (2, 1, 1, 3, 117.70, 1, '', '', 0, 'Siam Travel Co.'), (3, 1, 1, 1, 235.40, 1, '', '', 0, 'Cash');
 
 INSERT INTO PMSCMC_OutletMapping VALUES (1, 'S01');
 INSERT INTO PMSCMC_ShiftMapping VALUES

@@ -67,6 +67,11 @@ Public MustInherit Class DbTest
         Exec(conn, "INSERT INTO " & table & " VALUES (" & String.Join(", ", values.Select(Function(v, i) "@p" & i)) & ")", values)
     End Sub
 
+    ''' <summary>The rows of a query, each as its values joined by "|".</summary>
+    Protected Function Lines(ByVal conn As MySqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As String()
+        Return Rows(conn, sql, values).Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray()
+    End Function
+
     Protected Shared Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "poslink-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
