@@ -133,47 +133,58 @@ Public Class PMSApiServer
         Reply(context, 200, answer)
     End Sub
 
-    ''' <summary>Stores the folio and GL lines of every params entry in one database transaction.</summary>
+    ''' <summary>
+    ''' Reads the whole request first, so that a body it cannot read, or one with a tranCode missing
+    ''' from tranlist, stores nothing; then stores the folio and GL lines of every params entry in
+    ''' one database transaction.
+    ''' </summary>
     Private Sub Posting(ByVal context As HttpListenerContext, ByVal conn As MySqlConnection, ByVal body As String)
-        Dim request As Dictionary(Of String, Object)
-        Dim sales As List(Of Dictionary(Of String, Object))
-        Dim tranDate As Date
+        Dim folioLines As New List(Of Object())
+        Dim glLines As New List(Of Object())
         Try
-            request = json.Deserialize(Of Dictionary(Of String, Object))(body)
-            sales = ReadParams(body)
-            tranDate = Date.ParseExact(CStr(request("transactionDate")), "yyyyMMdd", CultureInfo.InvariantCulture)
+            Dim request As Dictionary(Of String, Object) = json.Deserialize(Of Dictionary(Of String, Object))(body)
+            Dim tranDate As Date = Date.ParseExact(CStr(request("transactionDate")), "yyyyMMdd", CultureInfo.InvariantCulture)
+            Dim time As String = CStr(request("transactionTime"))
+            Dim user As String = CStr(request("transactionUser"))
+            Dim tranCodes As List(Of String) = StubSql.Query(conn, "SELECT code FROM tranlist").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList()
+            For Each sale As Dictionary(Of String, Object) In ReadParams(body)
+                For Each line As Dictionary(Of String, Object) In CType(sale("postFolio"), ArrayList).Cast(Of Object).Concat(CType(sale("postInfdetail"), ArrayList).Cast(Of Object))
+                    If Not tranCodes.Contains(CStr(line("tranCode"))) Then Throw New InvalidDataException("Unknown tranCode " & CStr(line("tranCode")))
+                Next
+                For Each line As Dictionary(Of String, Object) In CType(sale("postFolio"), ArrayList)
+                    folioLines.Add({CInt(sale("folioNumber")), line("roomNumber"), CInt(line("guestNo")), line("tranCode"), line("description"),
+                        line("billRemark"), line("paymentRemark"), line("paymentFlag"), Amount(line("amount")), Amount(line("tax")),
+                        Amount(line("additionalTax")), Amount(line("service")), tranDate, time, user, sale("remark"), sale("checkNo"),
+                        sale("reference"), sale("outletcode"), request("transactionSource")})
+                Next
+                For Each line As Dictionary(Of String, Object) In CType(sale("postInfdetail"), ArrayList)
+                    glLines.Add({sale("outletcode"), sale("shiftcode"), sale("checkNo"), line("majorgroup"), line("minorgroup"),
+                        line("tranCode"), line("description"), Amount(line("totalAmount")), Amount(line("serviceAmount")),
+                        Amount(line("vatAmount")), Amount(line("discountAmount")), Amount(line("exciseAmount")), line("accToalAmount"),
+                        line("accDiscountAmount"), line("accServAmount"), line("accVatAmount"), line("accExciseAmount"), line("status"),
+                        line("offline"), user, time, tranDate})
+                Next
+            Next
         Catch ex As Exception
             Reply(context, 200, Status("400", "Bad Request", ex.Message))
             Exit Sub
         End Try
-        Dim time As String = CStr(request("transactionTime"))
-        Dim user As String = CStr(request("transactionUser"))
         Dim tranNos As New List(Of Object)
         Using dbTransaction As MySqlTransaction = conn.BeginTransaction()
-            For Each sale As Dictionary(Of String, Object) In sales
-                For Each line As Dictionary(Of String, Object) In CType(sale("postFolio"), ArrayList)
-                    Dim tranNo As Integer = NextNumber(conn, "foliotran", "tranno")
-                    StubSql.Execute(conn, "INSERT INTO foliotran (tranno, foliono, room_no, guestno, tran_code, description, billremark, " &
-                        "payremark2, payf, amount, org_amount, vat_amt, additiontax, serv_amt, tran_date, original_date, tran_time, tranuser, " &
-                        "remark, checkno, reference, outletcode, source_db) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p9, " &
-                        "@p10, @p11, @p12, @p13, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20)",
-                        tranNo, CInt(sale("folioNumber")), line("roomNumber"), CInt(line("guestNo")), line("tranCode"), line("description"),
-                        line("billRemark"), line("paymentRemark"), line("paymentFlag"), Amount(line("amount")), Amount(line("tax")),
-                        Amount(line("additionalTax")), Amount(line("service")), tranDate, time, user, sale("remark"), sale("checkNo"),
-                        sale("reference"), sale("outletcode"), request("transactionSource"))
-                    tranNos.Add(tranNo)
-                Next
-                For Each line As Dictionary(Of String, Object) In CType(sale("postInfdetail"), ArrayList)
-                    StubSql.Execute(conn, "INSERT INTO posinfdetail (rowids, outletcode, shiftcode, checkno, majorgroup, minorgroup, tran_code, " &
-                        "description, totalamt, servamt, vatamt, discountamt, exciseamt, acc_totalamt, acc_discountamt, acc_servamt, acc_vatamt, " &
-                        "acc_exciseamt, status, offline, postby, posttime, posdate) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, " &
-                        "@p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20, @p21, @p22)",
-                        NextNumber(conn, "posinfdetail", "rowids"), sale("outletcode"), sale("shiftcode"), sale("checkNo"), line("majorgroup"),
-                        line("minorgroup"), line("tranCode"), line("description"), Amount(line("totalAmount")), Amount(line("serviceAmount")),
-                        Amount(line("vatAmount")), Amount(line("discountAmount")), Amount(line("exciseAmount")), line("accToalAmount"),
-                        line("accDiscountAmount"), line("accServAmount"), line("accVatAmount"), line("accExciseAmount"), line("status"),
-                        line("offline"), user, time, tranDate)
-                Next
+            For Each values() As Object In folioLines
+                Dim tranNo As Integer = NextNumber(conn, "foliotran", "tranno")
+                StubSql.Execute(conn, "INSERT INTO foliotran (foliono, room_no, guestno, tran_code, description, billremark, payremark2, " &
+                    "payf, amount, vat_amt, additiontax, serv_amt, tran_date, tran_time, tranuser, remark, checkno, reference, outletcode, " &
+                    "source_db, tranno, org_amount, original_date) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, " &
+                    "@p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20, @p8, @p12)", values.Concat({CObj(tranNo)}).ToArray())
+                tranNos.Add(tranNo)
+            Next
+            For Each values() As Object In glLines
+                StubSql.Execute(conn, "INSERT INTO posinfdetail (outletcode, shiftcode, checkno, majorgroup, minorgroup, tran_code, " &
+                    "description, totalamt, servamt, vatamt, discountamt, exciseamt, acc_totalamt, acc_discountamt, acc_servamt, acc_vatamt, " &
+                    "acc_exciseamt, status, offline, postby, posttime, posdate, rowids) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, " &
+                    "@p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20, @p21, @p22)",
+                    values.Concat({CObj(NextNumber(conn, "posinfdetail", "rowids"))}).ToArray())
             Next
             dbTransaction.Commit()
         End Using
