@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Installs from Debian what the project needs when it is missing (Mono with Windows Forms and
-# System.Web.Extensions, Xvfb, MariaDB, Thai fonts), starts MariaDB and creates the database user that the
+# System.Web.Extensions, Xvfb, MariaDB, Noto UI fonts for the Thai texts), starts MariaDB and creates the database user that the
 # example and the tests connect with (posuser / pospass on 127.0.0.1).
 set -euo pipefail
 SUDO=""; [ "$(id -u)" = 0 ] || SUDO=sudo
@@ -10,7 +10,7 @@ command -v mono >/dev/null || need+=(mono-devel)
 [ -f /usr/lib/mono/4.5/System.Web.Extensions.dll ] || need+=(libmono-system-web-extensions4.0-cil)
 command -v xvfb-run >/dev/null || need+=(xvfb xauth)
 [ -x /usr/sbin/mariadbd ] || need+=(mariadb-server)
-dpkg -s fonts-thai-tlwg >/dev/null 2>&1 || need+=(fonts-thai-tlwg)
+dpkg -s fonts-noto-ui-core >/dev/null 2>&1 || need+=(fonts-noto-ui-core)
 if ((${#need[@]})); then
   $SUDO apt-get update -q
   DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y -q "${need[@]}"

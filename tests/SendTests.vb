@@ -80,6 +80,33 @@ Public Class SendTests
         Assert.Equal({CStr(expected)}, Lines(pos, "SELECT FolioSeq FROM PMSCMC_MaxFolioSeq"))
     End Sub
 
+    <Theory>
+    <InlineData(0, "DN")>
+    <InlineData(1, "BF")>
+    Public Sub SendTransaction_MapsTheShiftByPaidOrOpenTime(ByVal useOpenTime As Integer, ByVal shiftCode As String)
+        ' Bill 1 opened at 12:00 and was paid at 12:40; breakfast now runs to 12:10.
+        Exec(pos, "UPDATE PMSCMC_ConfigSetting SET UseTimeForMappingShift = @p0", useOpenTime)
+        Exec(pos, "UPDATE PMSCMC_ShiftMapping SET EndTime = @p0 WHERE ShiftID = @p1", New Date(2000, 1, 1, 12, 10, 0), 1)
+
+        Assert.True(Send(1, "RC0001", False), resultText)
+
+        Assert.Equal({shiftCode}, Lines(pms, "SELECT DISTINCT shiftcode FROM posinfdetail"))
+    End Sub
+
+    <Theory>
+    <InlineData(3, "P04")>
+    <InlineData(5, "P02")>
+    Public Sub SendTransaction_CardPayment_TakesItsCardTypesMappingAndMasksTheNumber(ByVal cardType As Integer, ByVal tranCode As String)
+        Exec(pos, "UPDATE PayDetail SET PayTypeID = @p0, CreditCardNo = @p1, CreditCardType = @p2 WHERE TransactionID = @p3",
+             2, "4111111111111111", cardType, 2)
+        Insert(pos, "PMSCMC_PaymentMapping", 1, 2, 3, 0, 0, "9901", "P04", "", "")
+        Insert(pms, "tranlist", "P04", "Visa payment", 0, 0, 0, "A", "1")
+
+        Assert.True(Send(2, "RC0002", False), resultText)
+
+        Assert.Equal({tranCode & "|411111XXXXXX1111"}, Lines(pms, "SELECT tran_code, creditcard_no FROM foliotran WHERE payf = @p0", "P"))
+    End Sub
+
     <Fact>
     Public Sub SendTransaction_OtherReceiptNotForARoom_IsSkipped()
         Insert(pos, "OrderTransaction", 4, 1, 1, Today, Today.AddHours(13), Today.AddHours(13), 11, 7, 4, Today.Year, Today.Month, 8, 1, "", 7, 10)
