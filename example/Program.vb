@@ -28,6 +28,12 @@ Module Program
         Next
     End Sub
 
+    ''' <summary>The list for the arguments shopID startSaleDate endSaleDate onlyNotSendToComanche.</summary>
+    Private Function ListTransactions(ByVal dbUtil As CDBUtil, ByVal conn As MySql.Data.MySqlClient.MySqlConnection, ByVal args() As String) As DataTable
+        Return Link.PMSComanche_ListTransactionForSendDataToComancheDB(dbUtil, conn, CInt(args(1)),
+            pRoMiSeUtil.FormatDateForMySQL(ToDate(args(2))), pRoMiSeUtil.FormatDateForMySQL(ToDate(args(3))), CBool(args(4)))
+    End Function
+
     <STAThread>
     Function Main(ByVal args() As String) As Integer
         If args.Length = 0 Then
@@ -61,15 +67,13 @@ Module Program
                 ok = Link.PMSComanche_SendTransactionToComancheDB(dbUtil, conn, CInt(args(1)), CInt(args(2)), CBool(args(3)), args(4), CBool(args(5)), resultText)
             Case "PMSComanche_ListTransactionForSendDataToComancheDB"
                 ' shopID startSaleDate endSaleDate onlyNotSendToComanche
-                PrintTransactions(Link.PMSComanche_ListTransactionForSendDataToComancheDB(dbUtil, conn, CInt(args(1)),
-                    pRoMiSeUtil.FormatDateForMySQL(ToDate(args(2))), pRoMiSeUtil.FormatDateForMySQL(ToDate(args(3))), CBool(args(4))))
+                PrintTransactions(ListTransactions(dbUtil, conn, args))
             Case "PMSComanche_SendAllTransactionToComancheDB"
                 ' shopID saleDate onlyNotSendToComanche
                 ok = Link.PMSComanche_SendAllTransactionToComancheDB(dbUtil, conn, CInt(args(1)), ToDate(args(2)), CBool(args(3)), resultText)
             Case "PMSComanche_SendTransactionFromDataTableToComancheDB"
                 ' shopID startSaleDate endSaleDate onlyNotSendToComanche rowIndexes (comma-separated, from the list)
-                Dim list As DataTable = Link.PMSComanche_ListTransactionForSendDataToComancheDB(dbUtil, conn, CInt(args(1)),
-                    pRoMiSeUtil.FormatDateForMySQL(ToDate(args(2))), pRoMiSeUtil.FormatDateForMySQL(ToDate(args(3))), CBool(args(4)))
+                Dim list As DataTable = ListTransactions(dbUtil, conn, args)
                 PrintTransactions(list)
                 Dim indexes() As Integer = Array.ConvertAll(args(5).Split(","c), Function(s) CInt(s))
                 ok = Link.PMSComanche_SendTransactionFromDataTableToComancheDB(dbUtil, conn, list, indexes, resultText)

@@ -85,7 +85,7 @@ Public Class PMSApiServer
         Dim sql As String = "SELECT * FROM guest WHERE status = 'I'"
         Dim values As New List(Of Object)
         Try
-            For Each param As Dictionary(Of String, Object) In ReadParams(body)
+            For Each param As Dictionary(Of String, Object) In ReadParams(json.Deserialize(Of Dictionary(Of String, Object))(body))
                 Dim value As String = CStr(param("value"))
                 Dim p As String = "@p" & values.Count
                 If CStr(param("status")) <> "Inhouse" Then Throw New InvalidDataException("unknown status " & CStr(param("status")))
@@ -147,7 +147,7 @@ Public Class PMSApiServer
             Dim time As String = CStr(request("transactionTime"))
             Dim user As String = CStr(request("transactionUser"))
             Dim tranCodes As List(Of String) = StubSql.Query(conn, "SELECT code FROM tranlist").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList()
-            For Each sale As Dictionary(Of String, Object) In ReadParams(body)
+            For Each sale As Dictionary(Of String, Object) In ReadParams(request)
                 For Each line As Dictionary(Of String, Object) In CType(sale("postFolio"), ArrayList).Cast(Of Object).Concat(CType(sale("postInfdetail"), ArrayList).Cast(Of Object))
                     If Not tranCodes.Contains(CStr(line("tranCode"))) Then Throw New InvalidDataException("Unknown tranCode " & CStr(line("tranCode")))
                 Next
@@ -193,8 +193,7 @@ Public Class PMSApiServer
         Reply(context, 200, answer)
     End Sub
 
-    Private Function ReadParams(ByVal body As String) As List(Of Dictionary(Of String, Object))
-        Dim request As Dictionary(Of String, Object) = json.Deserialize(Of Dictionary(Of String, Object))(body)
+    Private Shared Function ReadParams(ByVal request As Dictionary(Of String, Object)) As List(Of Dictionary(Of String, Object))
         If request Is Nothing OrElse Not request.ContainsKey("params") OrElse Not TypeOf request("params") Is ArrayList Then
             Throw New InvalidDataException("params is missing")
         End If
