@@ -130,6 +130,7 @@ Public Class POSLinkToComanche
                 Catch ex As Exception
                     resultText = GetLanguageText(67, 40, "ไม่สามารถติดต่อไปยังdatabase AR ของ Comanche") & " : " & ex.ToString
                     WriteDataToLogFile(resultText, " ")
+                    CloseConnectionToComanche(clsVariable)
                     Return False
                 End Try
             End If
@@ -233,6 +234,7 @@ Public Class POSLinkToComanche
                 ' and the empty resultText tells the caller this was a cancel, not an error.
                 If dialogSearchGuest.SelectGuestRowID = -1 Then
                     LinkComancheSQL.DeleteCMCPMSPaymentRoomInfo(dbUtil, posConn, transDetail.TransactionID, transDetail.ComputerID)
+                    CloseConnectionToComanche(clsVariable)
                     resultText = ""
                     Return False
                 End If
@@ -250,6 +252,7 @@ Public Class POSLinkToComanche
                 ' An empty AR number means the dialog was cancelled.
                 If dialogSearchARAccountNo.SelectARNo = "" Then
                     LinkComancheSQL.DeleteCMCPMSPaymentRoomInfo(dbUtil, posConn, transDetail.TransactionID, transDetail.ComputerID)
+                    CloseConnectionToComanche(clsVariable)
                     resultText = ""
                     Return False
                 End If
@@ -338,6 +341,7 @@ Public Class POSLinkToComanche
         ' For a whole day the hotel date is checked once with ids -1, and each transaction is
         ' checked again during sending.
         If Not PMSComanche_CheckValidPOSSaleDateAndHotelDate(clsVariable, saleDate, -1, -1, resultText) Then
+            CloseConnectionToComanche(clsVariable)
             Return False
         End If
 
@@ -401,6 +405,7 @@ Public Class POSLinkToComanche
                                                                         dtAllTransaction.Rows(sendIndex(i))("TransactionID"), _
                                                                         dtAllTransaction.Rows(sendIndex(i))("ComputerID"), _
                                                                         False, receiptNo, False, isCheckValidHotelDate, resultText) Then
+                CloseConnectionToComanche(clsVariable)
                 Return False
             End If
 
@@ -413,6 +418,7 @@ Public Class POSLinkToComanche
                                                                         dtAllTransaction.Rows(sendIndex(i))("TransactionID"), _
                                                                         dtAllTransaction.Rows(sendIndex(i))("ComputerID"), _
                                                                         False, receiptNo, True, isCheckValidHotelDate, resultText) Then
+                            CloseConnectionToComanche(clsVariable)
                             Return False
                         End If
                     End If
@@ -704,7 +710,7 @@ Public Class POSLinkToComanche
                                                     End If
                                                 End If
 
-                                                If dtPayTypeMapping.Rows(dummyPayTypeRoom(i))("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = dummyPayTypeRoom(i)
+                                                If dummyPayTypeRoom(i) <> -99 AndAlso dtPayTypeMapping.Rows(dummyPayTypeRoom(i))("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = dummyPayTypeRoom(i)
 
                                             Case Else
                                                 dummyPayTypeRoom(i) = tempStartVATRecord
@@ -956,7 +962,7 @@ Public Class POSLinkToComanche
                     Else
                         ' For room charges with a CardHolderName, the guest is found by matching
                         ' that value against rowids. Otherwise the guest is found by room number.
-                        If dummyPayTypeRoom(i) = -1 And dtPaymentMapping.Rows(i)("CardHolderName") <> "" Then
+                        If dummyPayTypeRoom(i) = -1 AndAlso dtPaymentMapping.Rows(i)("CardHolderName") <> "" Then
                             guestResult = dtActiveGuest.Select("rowids = '" & ReplaceSuitableStringForSQL(dtPaymentMapping.Rows(i)("CardHolderName")) & "'")
                         Else
                             guestResult = dtActiveGuest.Select("room = '" & ReplaceSuitableStringForSQL(dtPaymentMapping.Rows(i)("RoomNo")) & "'")
@@ -989,7 +995,7 @@ Public Class POSLinkToComanche
                     If dtPaymentMapping.Rows(i)("RoomNo") = "" Then
                         checkRoomResult = False
                     Else
-                        If dummyPayTypeRoom(i) = -1 And dtPaymentMapping.Rows(i)("CardHolderName") <> "" Then
+                        If dummyPayTypeRoom(i) = -1 AndAlso dtPaymentMapping.Rows(i)("CardHolderName") <> "" Then
                             checkRoomResult = SearchRoomAndGuestFromGuestIDForAPIGeustRoomResult(clsVariable, dtGuestList, dtPaymentMapping.Rows(i)("CardHolderName"), tmpCMCGuestRoomData, tmpApiGuestResult)
                         Else
                             checkRoomResult = SearchRoomAndGuestFromRoomNoForAPIGeustRoomResult(clsVariable, dtGuestList, dtPaymentMapping.Rows(i)("RoomNo"), tmpCMCGuestRoomData, tmpApiGuestResult)
@@ -1472,7 +1478,7 @@ Public Class POSLinkToComanche
                         ' negative one on folio lines.
                         LinkComancheSQL.CMC_InsertACTransfer(clsVariable.POSDBUtil, clsVariable.POSConn_AR, sqlCommand_2, dtPaymentMapping.Rows(i)("PayDetailID"), tempHotelDate, arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, vat, serviceCharge, totalPayment, memo, arChargeToRoomNo, rsvncs, Math.Abs(folioSeq), creditCardNo)
 
-                        LinkComancheSQL.InsertCMCPMSPaymentARAccountInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), roomNoAmount, dtPaymentMapping.Rows(i)("PayTypeID"), arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, vat, serviceCharge, totalPayment, memo, arChargeToRoomNo, rsvncs, Math.Abs(folioSeq), creditCardNo, dtPaymentMapping.Rows(i)("PayDetailID"), sqlCommand_2)
+                        LinkComancheSQL.InsertCMCPMSPaymentARAccountInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), dtPaymentMapping.Rows(i)("Amount"), dtPaymentMapping.Rows(i)("PayTypeID"), arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, vat, serviceCharge, totalPayment, memo, arChargeToRoomNo, rsvncs, Math.Abs(folioSeq), creditCardNo, dtPaymentMapping.Rows(i)("PayDetailID"), sqlCommand_2)
                     End If
                 Next
             End If

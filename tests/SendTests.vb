@@ -66,6 +66,24 @@ Public Class SendTests
                      Lines(pos, "SELECT PayDetailID, CMC_Dept, CMC_Amount, CMC_MST_ARNo, CMC_FolioSeq, AR_DocNo FROM PMSCMC_PaymentARAccountInfo"))
     End Sub
 
+    <Fact>
+    Public Sub SendTransaction_OneOfSeveralPaymentsToAR_RecordsThatPaymentsAmount()
+        Exec(pos, "UPDATE PMSCMC_PaymentMapping SET IsSendPayTypeToAR = @p0, AccountNoForAR = @p1 WHERE PayTypeID = @p0", 1, "A100")
+
+        Assert.True(Send(1, "RC0001", False), resultText)
+
+        Assert.Equal({"1|250.0000|16.3600|250.0000"}, Lines(pos, "SELECT PayDetailID, PaymentAmount, CMC_VAT, CMC_Amount FROM PMSCMC_PaymentARAccountInfo"))
+    End Sub
+
+    <Fact>
+    Public Sub SendTransaction_DummyRoomPaymentWithoutCardHolderName_IsPosted()
+        Exec(pos, "UPDATE PayDetail SET CardHolderName = NULL WHERE TransactionID = @p0 AND PayDetailID = @p0", 1)
+
+        Assert.True(Send(1, "RC0001", False), resultText)
+
+        Assert.Equal(5, Folio().Length)
+    End Sub
+
     <Theory>
     <InlineData(0, 18)>
     <InlineData(41, 42)>
