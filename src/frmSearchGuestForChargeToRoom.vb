@@ -283,6 +283,9 @@ Friend Class frmSearchGuestForChargeToRoom
             If (APICMCModule.CMCAPI_SearchGeust(clsVariable, searchField, optSearch, guestResultList, errMsg) = False) Then
                 POSAuthorizeAndMessageModule.POSFrontAuthorizeAndMessage.MessageDialog(errMsg, POSLanguageFunction.GetLanguageText(67, 24, "Invalid Data"), MessageBoxIcon.Exclamation)
 
+                ' The failed search emptied guestResultList, so the earlier rows go too.
+                lvwSearchResult.Items.Clear()
+                xcmdSelectGuest.Enabled = False
                 txtSearch.Select()
 
                 Exit Sub
@@ -352,7 +355,7 @@ Friend Class frmSearchGuestForChargeToRoom
                         guestData.SpecialService = ""
                     End If
                     If (guestData.Pax Is Nothing) Then
-                        guestData.Pax = ""
+                        guestData.Pax = "0"
                     End If
 
                     Dim strGuestNo As String = guestData.GustNo
@@ -552,7 +555,7 @@ Friend Class frmSearchGuestForChargeToRoom
             End If
             txtRemark.Text = dtGuest.Rows(selIndex).Item("remark")
 
-            Dim byteArr() As Byte
+            Dim byteArr() As Byte = Nothing
             Dim base64 As String
 
             If Not IsDBNull(dtGuest.Rows(selIndex).Item("picture")) Then
@@ -566,13 +569,11 @@ Friend Class frmSearchGuestForChargeToRoom
             ' guest's image.
             picGuestPicture.Image = Nothing
             If base64 <> "" Then
-                If System.IO.File.Exists(base64) Then
-                    Try
-                        picGuestPicture.Image = System.Drawing.Image.FromFile(base64)
-                    Catch ex As Exception
-                        picGuestPicture.Image = Nothing
-                    End Try
-                End If
+                Try
+                    picGuestPicture.Image = System.Drawing.Image.FromStream(New System.IO.MemoryStream(byteArr))
+                Catch ex As Exception
+                    picGuestPicture.Image = Nothing
+                End Try
             End If
 
             If Not IsDBNull(dtGuest.Rows(selIndex).Item("signname")) Then
@@ -585,13 +586,11 @@ Friend Class frmSearchGuestForChargeToRoom
             ' The signature is cleared first for the same reason as the picture.
             picSignature.Image = Nothing
             If base64 <> "" Then
-                If System.IO.File.Exists(base64) Then
-                    Try
-                        picSignature.Image = System.Drawing.Image.FromFile(base64)
-                    Catch ex As Exception
-                        picGuestPicture.Image = Nothing
-                    End Try
-                End If
+                Try
+                    picSignature.Image = System.Drawing.Image.FromStream(New System.IO.MemoryStream(byteArr))
+                Catch ex As Exception
+                    picSignature.Image = Nothing
+                End Try
             End If
         Else
             Dim roomData As New APIToCMC_Guest_RoomResult_Data

@@ -31,6 +31,25 @@ Public Class DialogTests
         Assert.Equal({"Late check-out"}, remark)
     End Sub
 
+    <Fact>
+    Public Sub ChargeToRoom_SelectingAGuest_ShowsThePictureAndSignatureFromThePMS()
+        Insert(pms, "guestprofile", 5001, Png(3, 2), Png(4, 1), "", "", "")
+        Dim picture As New List(Of String), signature As New List(Of String)
+        Dim driver As FormDriver = New FormDriver().Type("txtSearch", "101").Click("xcmdSearch").Pick(0) _
+            .Read("picGuestPicture", picture).Read("picSignature", signature).Click("xcmdClose")
+
+        ChargeToRoom(driver)
+
+        Assert.Equal({"3x2", "4x1"}, picture.Concat(signature))
+    End Sub
+
+    Private Shared Function Png(ByVal width As Integer, ByVal height As Integer) As Byte()
+        Using image As New Drawing.Bitmap(width, height), stream As New MemoryStream()
+            image.Save(stream, Drawing.Imaging.ImageFormat.Png)
+            Return stream.ToArray()
+        End Using
+    End Function
+
     <Theory>
     <InlineData("optRoomNumber", "10", 0, "101 102 103 104")>
     <InlineData("optGuestName", "tanaka", 0, "103")>
@@ -72,6 +91,7 @@ Public Class DialogTests
     Public Sub ChargeToRoom_InAPIMode_SearchesAndSelectsThroughThePMSAPI()
         Exec(pos, "UPDATE PMSCMC_ConfigSetting SET SendSaleToCMCType = @p0, CMCAPIURLAddress = @p1, CMCAPIToken = @p2, CMCAPIApplicationID = @p3",
              1, "http://127.0.0.1:18089", "test-token", "test-app")
+        Exec(pms, "UPDATE guest SET pax = NULL WHERE rowids = @p0", 1001)
         Dim driver As FormDriver = New FormDriver().Type("txtSearch", "999").Click("xcmdSearch") _
             .Type("txtSearch", "101").Click("xcmdSearch").Pick(0).Click("xcmdSelectGuest")
 

@@ -41,12 +41,15 @@ Public Class FormDriver
         Return Add(Sub(f) Find(Of ListView)(f, "lvwSearchResult").Items(row).Selected = True)
     End Function
 
-    ''' <summary>Reads a control's text, or with a column the texts of that column of the result list.</summary>
+    ''' <summary>Reads a control's text, a picture's size, or with a column the texts of that column of the result list.</summary>
     Public Function Read(ByVal name As String, ByVal into As List(Of String), Optional ByVal column As Integer = -1) As FormDriver
         Return Add(Sub(f)
                        Dim control As Control = Find(Of Control)(f, name)
                        If TypeOf control Is DateTimePicker Then
                            into.Add(CType(control, DateTimePicker).Value.ToString("yyyy-MM-dd"))
+                       ElseIf TypeOf control Is PictureBox Then
+                           Dim image As Drawing.Image = CType(control, PictureBox).Image
+                           into.Add(If(image Is Nothing, "", image.Width & "x" & image.Height))
                        ElseIf column < 0 Then
                            into.Add(control.Text)
                        Else

@@ -125,7 +125,7 @@ Public Class PMSApiServer
                 {"foloNumber", If(IsDBNull(guest("deffolio")), "1", CStr(guest("deffolio")))},
                 {"Title", Text(guest("title"))}, {"FirstName", Text(guest("first"))}, {"LastName", Text(guest("last"))},
                 {"Arrival", DateText(guest("arrive"))}, {"Departure", DateText(guest("depart"))},
-                {"Pax", CStr(guest("pax"))}, {"GuestMaster", ""}, {"SharedID", ""},
+                {"Pax", If(IsDBNull(guest("pax")), Nothing, CStr(guest("pax")))}, {"GuestMaster", ""}, {"SharedID", ""},
                 {"GuestVIP", Text(guest("gst_vip"))}, {"SpecialService", ""}, {"Remark", Text(guest("remark"))}})
         Next
         Dim answer As Dictionary(Of String, Object) = Status("200", "OK", "")

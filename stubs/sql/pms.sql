@@ -13,7 +13,7 @@ CREATE TABLE tablerunno (
 CREATE TABLE guest (
   rowids INT NOT NULL PRIMARY KEY,
   guestno INT NOT NULL, first VARCHAR(100), last VARCHAR(100), title VARCHAR(20),
-  pax INT NOT NULL DEFAULT 1, arrive DATE, depart DATE, room VARCHAR(20), rmtype VARCHAR(20),
+  pax INT DEFAULT 1, arrive DATE, depart DATE, room VARCHAR(20), rmtype VARCHAR(20),
   -- I: in house.
   status VARCHAR(2), gst_vip VARCHAR(10), remark VARCHAR(255), posnopost VARCHAR(1),
   rsvnno INT NOT NULL DEFAULT 0, reservno INT NOT NULL DEFAULT 0, deffolio INT,
