@@ -46,6 +46,7 @@ Module ExportUsageStockToTextFile
         Dim fileName As String = "UsageStock" & shopCode & "_" & saleDate.ToString("dd_MM_yyyy", currentCulture) & ".csv"
         Dim sqlResult As String = "Usage Stock For ShopID = " & shopID & ", SaleDate = " & saleDate.ToString("dd/MM/yyyy", currentCulture) & ", File Name : " & fileName
         WriteDataToLogFile(sqlResult, "")
+        Dim sr As System.IO.StreamWriter = Nothing
         Try
             ' strMsgAlert always holds the current step, so the failure text says where it
             ' stopped.
@@ -61,7 +62,7 @@ Module ExportUsageStockToTextFile
 
             Dim fs As New System.IO.FileStream(fileName, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Write)
             ' StreamWriter on a stream writes UTF-8 without a byte order mark.
-            Dim sr As New System.IO.StreamWriter(fs)
+            sr = New System.IO.StreamWriter(fs)
 
             strMsgAlert = "Write Data To Text File"
             Dim arrGroupHeader() As String = {}
@@ -128,6 +129,7 @@ Module ExportUsageStockToTextFile
         Catch ex As Exception
             resultText = strMsgAlert & " : " & ex.Message
             WriteDataToLogFile(resultText, " ")
+            If Not sr Is Nothing Then sr.Close()
             Return False
         End Try
         strMsgAlert = "End Export UsageStock Material"

@@ -48,6 +48,7 @@ Friend Class frmExportUsageStockToTextFile
     End Sub
 
     Private Sub xcmdCancel_Click(sender As System.Object, e As System.EventArgs) Handles xcmdCancel.Click
+        _clickCancel = True
         Me.Close()
     End Sub
 
