@@ -1,4 +1,4 @@
-' Job 5 and the API side of job 2: API mode against the PMS API stand-in, which this test run starts
+' Sending and the guest dialog in API mode, against the PMS API stand-in, which this test run starts
 ' on 127.0.0.1:18089 with token "test-token" and application id "test-app".
 Imports Link = POSLinkToComanche.POSLinkToComanche
 

@@ -1,7 +1,8 @@
-' Jobs 1, 2, 3 and 10: the dialogs, opened as the POS program opens them and driven through their
-' controls on the Xvfb display. Demo guests: 101 John Smith (arrived 2 days ago), 102 Mary Jones
-' (no POS posting, leaves tomorrow), 103 Ken Tanaka (all lock flags set), 104 Lena Meyer (left
-' yesterday), 9901 the outlet's house account. AR accounts: AR001 Siam Travel Co., AR002 Orchid Events.
+' The dialogs (guest, AR account, manual usage-stock export), opened as the POS program opens them
+' and driven through their controls on the Xvfb display. Demo guests: 101 John Smith (arrived 2 days
+' ago), 102 Mary Jones (no POS posting, leaves tomorrow), 103 Ken Tanaka (all lock flags set), 104
+' Lena Meyer (left yesterday), 9901 the outlet's house account. AR accounts: AR001 Siam Travel Co.,
+' AR002 Orchid Events.
 Imports System.Globalization
 Imports POSTypeClass
 Imports Link = POSLinkToComanche.POSLinkToComanche

@@ -1,7 +1,8 @@
-' Jobs 4, 6, 7 and 8 in database mode. Demo bill 1 (shop 1, paid 12:40, shift 2 "DN") has Pad Thai
-' 200 and mango sticky rice 80 (group FOOD; Pad Thai's department THAI has its own GL line) and iced
-' tea 100 (group BEV), 10 % service and 7 % VAT: 447.26 in all, paid 250 in cash (mapped to dummy
-' room 9901 with TranCode P01) and 197.26 charged to room 101. Bill 2 goes to AR, bill 3 was voided.
+' Sending, listing and batch sending in database mode. Demo bill 1 (shop 1, paid 12:40, shift 2
+' "DN") has Pad Thai 200 and mango sticky rice 80 (group FOOD; Pad Thai's department THAI has its
+' own GL line) and iced tea 100 (group BEV), 10 % service and 7 % VAT: 447.26 in all, paid 250 in
+' cash (mapped to dummy room 9901 with TranCode P01) and 197.26 charged to room 101. Bill 2 goes to
+' AR, bill 3 was voided.
 Imports System.Globalization
 Imports Link = POSLinkToComanche.POSLinkToComanche
 

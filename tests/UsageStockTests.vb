@@ -1,4 +1,4 @@
-' Job 9: the usage-stock file at end of day. The demo data has, today, sale usage of 1200 g + 300 g
+' The usage-stock file at end of day. The demo data has, today, sale usage of 1200 g + 300 g
 ' rice and 150.5 g sugar, 75 g rice of waste, a transfer in (no column) and an unapproved document.
 Imports System.Globalization
 Imports Link = POSLinkToComanche.POSLinkToComanche
