@@ -353,7 +353,7 @@ Module APICMCModule
 
                 ' For guest search, 404 means no match and gets its own text. Other types fall
                 ' through to the generic code and description.
-                Case "404"
+                Case APIToCMCType.RESULT_MESSAGE_NOTFOUND
                     '404 บางงานจะ return เพราะหาไม่เจออยู่แล้ว
                     Select Case apiType
                         Case APIToCMCType.CMCAPI_GUEST

@@ -496,14 +496,14 @@ Public Class POSLinkToComanche
         ' They are sent only when that payment is pay type 1130, charge-to-room, or mapped with
         ' both a dummy room and a TranCode.
         Select Case dtTransactionDetail.Rows(0)("TransactionStatusID")
-            Case 11, 12, 13
+            Case GlobalVariable.transactionStatusID.OpenOrder, GlobalVariable.transactionStatusID.OpenAdvanceOrder, GlobalVariable.transactionStatusID.OpenOrderCanServeAdvanceOrder
                 dtPaymentMapping = LinkComancheSQL.GetTransactionPMSCMCMappingPayment(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), isFrontTable)
                 If dtPaymentMapping.Rows.Count = 0 Then
                     ' --> ถ้าไม่เจอ Transaction ใน SaleDaily แสดงว่าแค่ Void มาจาก Front Table ให้ข้าม Transaction นี้ไป
                     isChargeToPayment = False
                 Else
                     ' Pay type 1130 always counts as postable, whatever its mapping.
-                    If dtPaymentMapping.Rows(0)("PaymentTypeID") = 1130 Then
+                    If dtPaymentMapping.Rows(0)("PaymentTypeID") = GlobalVariable.paymentType.NonCashLimitAccount Then
                         ' --> ถ้าบิลนี้จ่ายด้วยเงินเชื่อ ให้ส่งเข้าเป็น AR
                         isChargeToPayment = True
                     Else
@@ -598,7 +598,7 @@ Public Class POSLinkToComanche
 
             ' Setting 1 maps the shift by the bill's OpenTime; any other value uses PaidTime. The
             ' same time is later sent as the posting time.
-            If clsVariable.useTimeForMappingShiftType = 1 Then
+            If clsVariable.useTimeForMappingShiftType = GlobalVariable.USETIMEMAPPINGSHIFT_OPENTIME Then
                 tempDate = CDate(dtTransactionDetail.Rows(0)("OpenTime"))
             Else
                 tempDate = CDate(dtTransactionDetail.Rows(0)("PaidTime"))
@@ -661,7 +661,7 @@ Public Class POSLinkToComanche
 
 
                 Select Case dtPaymentMapping.Rows(i)("PayTypeID")
-                    Case 1130
+                    Case GlobalVariable.paymentType.NonCashLimitAccount
                         dummyPayTypeRoom(i) = -1
                     Case Else
                         ' Only the first mapping row with the same PayTypeID is used, because of
@@ -863,7 +863,7 @@ Public Class POSLinkToComanche
                 For i = 0 To dtPaymentMapping.Rows.Count - 1
                     ' Any payment with pay type 1130 sets folioSeq to 0. No new sequence is taken
                     ' and no negation happens.
-                    If dtPaymentMapping.Rows(i)("PayTypeID") = 1130 Then
+                    If dtPaymentMapping.Rows(i)("PayTypeID") = GlobalVariable.paymentType.NonCashLimitAccount Then
                         isForExportToAR = False
                         Exit For
                     End If
@@ -1699,7 +1699,7 @@ Public Class POSLinkToComanche
                 Return True
             End If
 
-            If clsVariable.useTimeForMappingShiftType = 1 Then
+            If clsVariable.useTimeForMappingShiftType = GlobalVariable.USETIMEMAPPINGSHIFT_OPENTIME Then
                 tempDate = CDate(dtTransactionDetail.Rows(0)("OpenTime"))
             Else
                 tempDate = CDate(dtTransactionDetail.Rows(0)("PaidTime"))
@@ -1748,7 +1748,7 @@ Public Class POSLinkToComanche
                 dummyPayTypeRoom(i) = -99
 
                 Select Case dtPaymentMapping.Rows(i)("PayTypeID")
-                    Case 1130
+                    Case GlobalVariable.paymentType.NonCashLimitAccount
                         dummyPayTypeRoom(i) = -1
                     Case Else
                         For tempStartVATRecord = 0 To dtPayTypeMapping.Rows.Count - 1
