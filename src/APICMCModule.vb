@@ -252,12 +252,10 @@ Module APICMCModule
             Return Nothing
         End If
 
-        Dim reDate As Date
         ' A month of 13 or a day past the end of the month makes the Date constructor throw, and
         ' the catch returns Nothing.
         Try
-            reDate = New Date(myYear, myMonth, myDay)
-            Return reDate
+            Return New Date(myYear, myMonth, myDay)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -300,7 +298,6 @@ Module APICMCModule
             WriteDataToLogFile(logMessage)
         End If
 
-        Dim postData As String = POSTValueString
         Dim resultString As String
         Try
             ' Only the hotel date call uses GET; every other type, including unknown ones, is sent
@@ -308,7 +305,7 @@ Module APICMCModule
             If apiType = APIToCMCType.CMCAPI_HOTELDATE Then
                 resultString = client.DownloadString(url)
             Else
-                resultString = client.UploadString(url, "POST", postData)
+                resultString = client.UploadString(url, "POST", POSTValueString)
             End If
 
             logMessage = "Result : " & resultString

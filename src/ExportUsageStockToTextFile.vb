@@ -146,17 +146,16 @@ Module ExportUsageStockToTextFile
                                          ByVal strMaterialCode As String, ByVal strMaterialName As String, ByVal strUnitSmallName As String, _
                                          ByVal usageAmount() As String) As String
         Dim sHeadline As String
-        Dim comma As String = delimeter
 
-        sHeadline = ReplaceDelimeterInString(strSaleDate, delimeter) & comma & _
-                    ReplaceDelimeterInString(strShopCode, delimeter) & comma & _
-                    ReplaceDelimeterInString(strMaterialCode, delimeter) & comma & _
-                    ReplaceDelimeterInString(strMaterialName, delimeter) & comma & _
+        sHeadline = ReplaceDelimeterInString(strSaleDate, delimeter) & delimeter & _
+                    ReplaceDelimeterInString(strShopCode, delimeter) & delimeter & _
+                    ReplaceDelimeterInString(strMaterialCode, delimeter) & delimeter & _
+                    ReplaceDelimeterInString(strMaterialName, delimeter) & delimeter & _
                     ReplaceDelimeterInString(strUnitSmallName, delimeter)
 
         Dim NsPos As Integer
         For NsPos = 0 To usageAmount.Length - 1
-            sHeadline = sHeadline & comma & ReplaceDelimeterInString(usageAmount(NsPos), delimeter)
+            sHeadline = sHeadline & delimeter & ReplaceDelimeterInString(usageAmount(NsPos), delimeter)
         Next
         Return sHeadline
     End Function

@@ -2,7 +2,6 @@ Imports POSMySQL.PosMySQL
 Imports FrontUtil.POSLanguageFunction
 Module LinkComancheUtilModule
     Friend Function WriteDataToLogFile(ByVal logHeader As String, Optional ByVal logDetail As String = "") As Boolean
-        Dim s As String = System.IO.Path.DirectorySeparatorChar
         Dim invariantCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         Dim logFolder As String = Application.StartupPath & System.IO.Path.DirectorySeparatorChar & "Log"
 

@@ -358,13 +358,7 @@ Friend Class frmSearchGuestForChargeToRoom
                         guestData.Pax = "0"
                     End If
 
-                    Dim strGuestNo As String = guestData.GustNo
-                    Dim strPax As String = guestData.Pax
-                    Dim strArrive As String = guestData.Arrival
-                    Dim strDepart As String = guestData.Departure
-
-
-                    InsertDataIntoListView(roomData.RoomNumber, guestData.FirstName, guestData.LastName, guestData.Title, strGuestNo, CInt(strPax), strArrive, strDepart, guestData.GuestVIP)
+                    InsertDataIntoListView(roomData.RoomNumber, guestData.FirstName, guestData.LastName, guestData.Title, guestData.GustNo, CInt(guestData.Pax), guestData.Arrival, guestData.Departure, guestData.GuestVIP)
                 Next
             Next
         End If
@@ -712,7 +706,7 @@ Friend Class frmSearchGuestForChargeToRoom
             If (API_GetGuestAndRoomDataFromGuestResultList(selIndex, roomData, guestData) = True) Then
                 ' A non-numeric ID becomes 0 so that CInt below does not throw.
                 If Not IsNumeric(guestData.GuestID) Then
-                    guestData.GuestID = CStr(0)
+                    guestData.GuestID = "0"
                 End If
 
                 _guestRowID = CInt(guestData.GuestID)
