@@ -345,13 +345,13 @@ Public Class POSLinkToComanche
             Return False
         End If
 
-        Dim tempSaleTime As String
+        Dim tempSaleDate As String
         Dim dtAllTransaction As DataTable
         Dim sendData() As Integer
         Dim iCount As Integer
-        tempSaleTime = FormatDateForMySQL(saleDate)
+        tempSaleDate = FormatDateForMySQL(saleDate)
 
-        dtAllTransaction = LinkComancheSQL.ListAllTransactionDetailForSendData(dbUtil, posConn, shopID, tempSaleTime, tempSaleTime, onlyNotSendToComanche)
+        dtAllTransaction = LinkComancheSQL.ListAllTransactionDetailForSendData(dbUtil, posConn, shopID, tempSaleDate, tempSaleDate, onlyNotSendToComanche)
 
         ' ReDim to -1 gives an empty array, so a day with no rows sends nothing and returns True.
         ' The list holds every row index, 0 to n-1.
@@ -452,27 +452,27 @@ Public Class POSLinkToComanche
         Dim myReceiptHeader As String
         Dim dtTranList As DataTable, dtActiveGuest As DataTable, dtARAccount As DataTable
         Dim totalPriceBeforeVAT As Decimal
-        Dim vatBeforePay As Decimal, serviceChargeBeforePay As Decimal, serviceChargeBeforeAdjust As Decimal
+        Dim vatBeforePay As Decimal, serviceChargeBeforePay As Decimal, serviceChargeLeftForOrderRows As Decimal
         Dim dtTransactionDetail As DataTable, dtShiftMapping As DataTable, dtPaymentMapping As DataTable, dtPayTypeMapping As DataTable
         Dim dtGLProdGroup As DataTable, dtGLProdDept As DataTable, dtTemp As DataTable, dtPaidStaff As DataTable
-        Dim currentVATRecord As Integer, tempStartVATRecord As Integer, tempTransNo As Integer, mulValueForVoid As Integer
+        Dim currentVATRecord As Integer, j As Integer, k As Integer, mulValueForVoid As Integer
         Dim folioSeq As Integer, posShiftID As Integer, productLevelID As Integer
         Dim folioTranNo As Integer, paymentFolioTranNo As Integer, posInfoNo As Integer, staffName As String
         Dim currentService As Decimal, currentVATPrice As Decimal
-        Dim currentTotalPrice As Decimal, currentDiscountPrice As Decimal, currentPaymentPrice As Decimal, totalSameGLCode As Decimal
+        Dim currentTotalPrice As Decimal, orderRowServiceCharge As Decimal, orderRowVATPrice As Decimal, vatLeftForOrderRows As Decimal
         Dim tempDate As Date, hotelDate As Date, shiftStartTime As Date, shiftEndTime As Date
         Dim tempSaleDate As String, tempHotelDate As String, tempMappingShiftTime As String, mappingShiftTime As String
         Dim guestPayType As Boolean
         Dim daySymbol As String, monthSymbol As String, creditCardNo As String, shiftCode As String, outletCode As String
         Dim displayComment As String, glDisplayComment As String, nonGuestRemark As String, tranCode As String
         Dim arAccountCode As String, arAccountDescription As String, arChargeToRoomNo As String, arStaffName As String
-        Dim rsvncs As String, memo As String
-        Dim sqlCommand As String, sqlCommand_2 As String, selectCondition As String
+        Dim arPayType As String, memo As String
+        Dim logMessage As String, arDocNo As String, selectCondition As String
         Dim isChargeToPayment As Boolean, isForExportToAR As Boolean
         Dim guestRowID As Integer, reservNo As Integer, rsvnNo As Integer, roomNo As String, guestNo As Integer, defFolio As Integer
         Dim guestResult() As DataRow, orderResult() As DataRow, tranResult() As DataRow, deptResult() As DataRow
 
-        Dim dtGuestList() As List(Of APIToCMC_Guest_RoomResult_Data)
+        Dim apiGuestRoomResultList() As List(Of APIToCMC_Guest_RoomResult_Data)
         Dim apiSaleInfoData As APIToCMC_SendSale_SaleInfo_Data
         Dim apiSaleInfoDataList As List(Of APIToCMC_SendSale_SaleInfo_Data)
         Dim apiPostFolioData As APIToCMC_SendSale_PostFolio_Data
@@ -486,8 +486,8 @@ Public Class POSLinkToComanche
             mulValueForVoid = 1
         End If
 
-        sqlCommand = "Check if Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
-        WriteDataToLogFile(sqlCommand, "")
+        logMessage = "Check if Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
+        WriteDataToLogFile(logMessage, "")
 
         ' ---------------------------------Get Transaction Detail----------------------------------------------------------------------
         dtTransactionDetail = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, isFrontTable)
@@ -528,8 +528,8 @@ Public Class POSLinkToComanche
                 ' A skip returns True with an empty resultText, so batch sending moves on to the
                 ' next transaction.
                 If Not isChargeToPayment Then
-                    sqlCommand = "Not Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " (Other Receipt is not charge to room and not set dummy room or trancode.)"
-                    WriteDataToLogFile(sqlCommand, "")
+                    logMessage = "Not Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " (Other Receipt is not charge to room and not set dummy room or trancode.)"
+                    WriteDataToLogFile(logMessage, "")
                     resultText = ""
                     Return True
                 End If
@@ -538,8 +538,8 @@ Public Class POSLinkToComanche
 
         Dim tempLog As String = ""
 
-        sqlCommand = "Start Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
-        WriteDataToLogFile(sqlCommand, "")
+        logMessage = "Start Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
+        WriteDataToLogFile(logMessage, "")
 
         ' The hotel-date check comes after the skip, so a skipped transaction never fails on its
         ' date.
@@ -577,8 +577,8 @@ Public Class POSLinkToComanche
             ' Export figures are recalculated before they are read. A failure here stops the send
             ' before anything is written to the PMS.
             If Not CalculateDataForExportForOneTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, isFrontTable, resultText) Then
-                sqlCommand = tempLog & " : " & resultText
-                WriteDataToLogFile(sqlCommand, " ")
+                logMessage = tempLog & " : " & resultText
+                WriteDataToLogFile(logMessage, " ")
                 Return False
             End If
 
@@ -589,8 +589,8 @@ Public Class POSLinkToComanche
             dtTemp = LinkComancheSQL.GetOtherIncomeTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID)
 
             If dtTransactionDetail.Rows.Count = 0 Then
-                sqlCommand = "Transaction Not Found!!"
-                WriteDataToLogFile(sqlCommand, " ")
+                logMessage = "Transaction Not Found!!"
+                WriteDataToLogFile(logMessage, " ")
                 resultText = ""
                 Return True
             End If
@@ -667,16 +667,16 @@ Public Class POSLinkToComanche
                         ' Only the first mapping row with the same PayTypeID is used, because of
                         ' the Exit For below. Pay type 2 is the exception: it searches onward from
                         ' that row for a better card-type match.
-                        For tempStartVATRecord = 0 To dtPayTypeMapping.Rows.Count - 1
-                            If dtPayTypeMapping.Rows(tempStartVATRecord)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") Then
+                        For j = 0 To dtPayTypeMapping.Rows.Count - 1
+                            If dtPayTypeMapping.Rows(j)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") Then
                                 ' IsChargeToRoom = 1 turns the payment into a room charge (-1),
                                 ' and AR is still possible through IsSendPayTypeToAR. Values other
                                 ' than 1 keep an index into the mapping. Value 3 also suppresses
                                 ' the payment line and the "I" shift code further down.
-                                Select Case dtPayTypeMapping.Rows(tempStartVATRecord)("IsChargeToRoom")
+                                Select Case dtPayTypeMapping.Rows(j)("IsChargeToRoom")
                                     Case 1
                                         dummyPayTypeRoom(i) = -1
-                                        If dtPayTypeMapping.Rows(tempStartVATRecord)("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = tempStartVATRecord
+                                        If dtPayTypeMapping.Rows(j)("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = j
                                     Case Else
                                         Select Case dtPaymentMapping.Rows(i)("PayTypeID")
                                             Case 2
@@ -688,22 +688,22 @@ Public Class POSLinkToComanche
                                                     ' start at the first row found for pay type 2, so
                                                     ' card-specific rows listed before it are never
                                                     ' seen.
-                                                    For tempTransNo = tempStartVATRecord To dtPayTypeMapping.Rows.Count - 1
-                                                        If dtPayTypeMapping.Rows(tempTransNo)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") And _
-                                                            dtPayTypeMapping.Rows(tempTransNo)("CreditCardTypeID") = dtPaymentMapping.Rows(i)("CreditCardType") And _
+                                                    For k = j To dtPayTypeMapping.Rows.Count - 1
+                                                        If dtPayTypeMapping.Rows(k)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") And _
+                                                            dtPayTypeMapping.Rows(k)("CreditCardTypeID") = dtPaymentMapping.Rows(i)("CreditCardType") And _
                                                             dtPaymentMapping.Rows(i)("CreditCardType") <> 0 Then
 
-                                                            dummyPayTypeRoom(i) = tempTransNo
+                                                            dummyPayTypeRoom(i) = k
                                                             Exit For
                                                         End If
                                                     Next
 
                                                     If dummyPayTypeRoom(i) = -99 Then
-                                                        For tempTransNo = tempStartVATRecord To dtPayTypeMapping.Rows.Count - 1
-                                                            If dtPayTypeMapping.Rows(tempTransNo)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") And _
-                                                                dtPayTypeMapping.Rows(tempTransNo)("CreditCardTypeID") = 0 Then
+                                                        For k = j To dtPayTypeMapping.Rows.Count - 1
+                                                            If dtPayTypeMapping.Rows(k)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") And _
+                                                                dtPayTypeMapping.Rows(k)("CreditCardTypeID") = 0 Then
 
-                                                                dummyPayTypeRoom(i) = tempTransNo
+                                                                dummyPayTypeRoom(i) = k
                                                                 Exit For
                                                             End If
                                                         Next
@@ -713,15 +713,15 @@ Public Class POSLinkToComanche
                                                 If dummyPayTypeRoom(i) <> -99 AndAlso dtPayTypeMapping.Rows(dummyPayTypeRoom(i))("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = dummyPayTypeRoom(i)
 
                                             Case Else
-                                                dummyPayTypeRoom(i) = tempStartVATRecord
+                                                dummyPayTypeRoom(i) = j
                                                 ' Other pay types take the first matching row.
                                                 ' IsChargeToRoom = 2 always routes the payment to
                                                 ' AR; any other value routes it only when
                                                 ' IsSendPayTypeToAR = 1.
-                                                If dtPayTypeMapping.Rows(tempStartVATRecord)("IsChargeToRoom") = 2 Then
-                                                    arPayTypeIndex(i) = tempStartVATRecord
+                                                If dtPayTypeMapping.Rows(j)("IsChargeToRoom") = 2 Then
+                                                    arPayTypeIndex(i) = j
                                                 Else
-                                                    If dtPayTypeMapping.Rows(tempStartVATRecord)("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = tempStartVATRecord
+                                                    If dtPayTypeMapping.Rows(j)("IsSendPayTypeToAR") = 1 Then arPayTypeIndex(i) = j
                                                 End If
                                         End Select
                                 End Select
@@ -754,16 +754,16 @@ Public Class POSLinkToComanche
 
 
             If myShiftIndex = -1 Then
-                sqlCommand = "Can not find Shift Mapping for this transaction. (" & Format(tempDate, "HH:mm") & ")"
-                WriteDataToLogFile(sqlCommand, " ")
-                resultText = sqlCommand
+                logMessage = "Can not find Shift Mapping for this transaction. (" & Format(tempDate, "HH:mm") & ")"
+                WriteDataToLogFile(logMessage, " ")
+                resultText = logMessage
                 Return False
             End If
 
             If Not guestPayType Then
-                sqlCommand = "Can not find Payment Mapping for this transaction"
-                WriteDataToLogFile(sqlCommand, "")
-                resultText = sqlCommand
+                logMessage = "Can not find Payment Mapping for this transaction"
+                WriteDataToLogFile(logMessage, "")
+                resultText = logMessage
                 Return False
             End If
 
@@ -783,7 +783,7 @@ Public Class POSLinkToComanche
             Dim dtOrderMajor As DataTable = LinkComancheSQL.GetPaymentByOrderDetailMappingProductGroup(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, posShiftID, productLevelID, isFrontTable)
 
             Dim allRoomNoList() As String, allTranCodeList() As String
-            Dim roomNoAmount As Decimal
+            Dim paymentAmount As Decimal
             allRoomNoList = {}
             allTranCodeList = {}
 
@@ -804,8 +804,8 @@ Public Class POSLinkToComanche
                 End If
 
                 ' allRoomNoList gets exactly one entry per payment, in payment order, possibly
-                ' empty. The API lookup relies on that order, because dtGuestList is indexed the
-                ' same way.
+                ' empty. The API lookup relies on that order, because apiGuestRoomResultList is
+                ' indexed the same way.
                 ReDim Preserve allRoomNoList(allRoomNoList.Length)
                 allRoomNoList(allRoomNoList.Length - 1) = dtPaymentMapping.Rows(i)("RoomNo")
 
@@ -833,7 +833,7 @@ Public Class POSLinkToComanche
 
             dtActiveGuest = New DataTable
             dtTranList = New DataTable
-            ReDim dtGuestList(-1)
+            ReDim apiGuestRoomResultList(-1)
             ' In database mode every non-empty room must have a guest and every non-empty TranCode
             ' must exist, or the send fails before any PMS row is written. In API mode only rooms
             ' are checked, one API search per entry including empty ones.
@@ -842,7 +842,7 @@ Public Class POSLinkToComanche
                     Return False
                 End If
             Else
-                If Not GetAndCheckValidateGuestDetailForSendDataToComancheForUsingAPI(clsVariable, allRoomNoList, dtGuestList, resultText) Then
+                If Not GetAndCheckValidateGuestDetailForSendDataToComancheForUsingAPI(clsVariable, allRoomNoList, apiGuestRoomResultList, resultText) Then
                     Return False
                 End If
             End If
@@ -954,7 +954,7 @@ Public Class POSLinkToComanche
 
             For i = 0 To dtPaymentMapping.Rows.Count - 1
 
-                sqlCommand = "Get Guest/ Room Detail "
+                logMessage = "Get Guest/ Room Detail "
 
                 If Not clsVariable.isSendSaleDataViaAPI Then
                     If dtPaymentMapping.Rows(i)("RoomNo") = "" Then
@@ -996,9 +996,9 @@ Public Class POSLinkToComanche
                         checkRoomResult = False
                     Else
                         If dummyPayTypeRoom(i) = -1 AndAlso dtPaymentMapping.Rows(i)("CardHolderName") <> "" Then
-                            checkRoomResult = SearchRoomAndGuestFromGuestIDForAPIGeustRoomResult(clsVariable, dtGuestList, dtPaymentMapping.Rows(i)("CardHolderName"), tmpCMCGuestRoomData, tmpApiGuestResult)
+                            checkRoomResult = SearchRoomAndGuestFromGuestIDForAPIGeustRoomResult(clsVariable, apiGuestRoomResultList, dtPaymentMapping.Rows(i)("CardHolderName"), tmpCMCGuestRoomData, tmpApiGuestResult)
                         Else
-                            checkRoomResult = SearchRoomAndGuestFromRoomNoForAPIGeustRoomResult(clsVariable, dtGuestList, dtPaymentMapping.Rows(i)("RoomNo"), tmpCMCGuestRoomData, tmpApiGuestResult)
+                            checkRoomResult = SearchRoomAndGuestFromRoomNoForAPIGeustRoomResult(clsVariable, apiGuestRoomResultList, dtPaymentMapping.Rows(i)("RoomNo"), tmpCMCGuestRoomData, tmpApiGuestResult)
                         End If
                     End If
 
@@ -1028,9 +1028,8 @@ Public Class POSLinkToComanche
                 End If
 
 
-                ' roomNoAmount starts as the payment amount. It is negated and made absolute again
-                ' further down, in that order.
-                roomNoAmount = dtPaymentMapping.Rows(i)("Amount")
+                ' paymentAmount is negated and made absolute again further down, in that order.
+                paymentAmount = dtPaymentMapping.Rows(i)("Amount")
 
                 If dtPaymentMapping.Rows(i)("IsCalculateVAT") = 1 Then
                     currentVATRecord = currentVATRecord + 1
@@ -1046,7 +1045,7 @@ Public Class POSLinkToComanche
                             ' A zero VAT base would divide by zero, so the share is zero.
                             currentVATPrice = 0
                         Else
-                            currentVATPrice = Format((dtTransactionDetail.Rows(0)("TransactionVAT") * roomNoAmount / currentAmount), clsVariable.stringFormat_PMS_Price)
+                            currentVATPrice = Format((dtTransactionDetail.Rows(0)("TransactionVAT") * paymentAmount / currentAmount), clsVariable.stringFormat_PMS_Price)
                         End If
                         vatBeforePay = vatBeforePay - currentVATPrice
                     End If
@@ -1064,7 +1063,7 @@ Public Class POSLinkToComanche
                     If currentTotalAmount = 0 Then
                         currentService = 0
                     Else
-                        currentService = Format((dtTransactionDetail.Rows(0)("ServiceChargeBeforeVAT") * roomNoAmount / currentTotalAmount), clsVariable.stringFormat_PMS_Price)
+                        currentService = Format((dtTransactionDetail.Rows(0)("ServiceChargeBeforeVAT") * paymentAmount / currentTotalAmount), clsVariable.stringFormat_PMS_Price)
                     End If
                     serviceChargeBeforePay = serviceChargeBeforePay - currentService
                 End If
@@ -1076,45 +1075,44 @@ Public Class POSLinkToComanche
 
                 ' This payment's VAT and service shares are split again across its product-group
                 ' rows, in proportion to PayPrice over the payment amount, and the last row takes
-                ' what is left. Despite their names, currentPaymentPrice holds a row's VAT share
-                ' and currentDiscountPrice holds its service share. Example: a payment of 300 with
-                ' VAT 30 over rows of 100 and 200 gives 10.00, then the remaining 20.00.
-                totalSameGLCode = currentVATPrice
-                serviceChargeBeforeAdjust = currentService
+                ' what is left. Example: a payment of 300 with VAT 30 over rows of 100 and 200
+                ' gives 10.00, then the remaining 20.00.
+                vatLeftForOrderRows = currentVATPrice
+                serviceChargeLeftForOrderRows = currentService
 
                 ' A payment with no matching order rows posts no revenue line. folioTranNo then
                 ' keeps whatever value it held before.
-                For tempTransNo = 0 To orderResult.Length - 1
-                    currentTotalPrice = orderResult(tempTransNo)("PayPrice")
+                For k = 0 To orderResult.Length - 1
+                    currentTotalPrice = orderResult(k)("PayPrice")
 
                     ' A payment carrying no VAT puts zero VAT on every row. Service has no such
                     ' shortcut and is still split by amount.
-                    If totalSameGLCode = 0 Then
-                        currentPaymentPrice = 0
+                    If vatLeftForOrderRows = 0 Then
+                        orderRowVATPrice = 0
                     Else
-                        If tempTransNo = orderResult.Length - 1 Then
-                            currentPaymentPrice = Format(totalSameGLCode, clsVariable.stringFormat_PMS_Price)
-                            totalSameGLCode = 0
+                        If k = orderResult.Length - 1 Then
+                            orderRowVATPrice = Format(vatLeftForOrderRows, clsVariable.stringFormat_PMS_Price)
+                            vatLeftForOrderRows = 0
                         Else
-                            If roomNoAmount = 0 Then
-                                currentPaymentPrice = 0
+                            If paymentAmount = 0 Then
+                                orderRowVATPrice = 0
                             Else
-                                currentPaymentPrice = Format(((currentVATPrice * currentTotalPrice) / roomNoAmount), clsVariable.stringFormat_PMS_Price)
+                                orderRowVATPrice = Format(((currentVATPrice * currentTotalPrice) / paymentAmount), clsVariable.stringFormat_PMS_Price)
                             End If
-                            totalSameGLCode = totalSameGLCode - currentPaymentPrice
+                            vatLeftForOrderRows = vatLeftForOrderRows - orderRowVATPrice
                         End If
                     End If
 
-                    If tempTransNo = orderResult.Length - 1 Then
-                        currentDiscountPrice = Format(serviceChargeBeforeAdjust, clsVariable.stringFormat_PMS_Price)
-                        serviceChargeBeforeAdjust = 0
+                    If k = orderResult.Length - 1 Then
+                        orderRowServiceCharge = Format(serviceChargeLeftForOrderRows, clsVariable.stringFormat_PMS_Price)
+                        serviceChargeLeftForOrderRows = 0
                     Else
-                        If roomNoAmount = 0 Then
-                            currentDiscountPrice = 0
+                        If paymentAmount = 0 Then
+                            orderRowServiceCharge = 0
                         Else
-                            currentDiscountPrice = Format(((currentService * currentTotalPrice) / roomNoAmount), clsVariable.stringFormat_PMS_Price)
+                            orderRowServiceCharge = Format(((currentService * currentTotalPrice) / paymentAmount), clsVariable.stringFormat_PMS_Price)
                         End If
-                        serviceChargeBeforeAdjust = serviceChargeBeforeAdjust - currentDiscountPrice
+                        serviceChargeLeftForOrderRows = serviceChargeLeftForOrderRows - orderRowServiceCharge
                     End If
 
                     ' Revenue lines get an empty shift code for room charges and for
@@ -1132,11 +1130,11 @@ Public Class POSLinkToComanche
                     ' For a void the revenue amounts are negated here, after the split, so the
                     ' split itself always works on positive figures.
                     currentTotalPrice = mulValueForVoid * currentTotalPrice
-                    currentPaymentPrice = mulValueForVoid * currentPaymentPrice
-                    currentDiscountPrice = mulValueForVoid * currentDiscountPrice
+                    orderRowVATPrice = mulValueForVoid * orderRowVATPrice
+                    orderRowServiceCharge = mulValueForVoid * orderRowServiceCharge
 
 
-                    tranCode = orderResult(tempTransNo)("TranCode")
+                    tranCode = orderResult(k)("TranCode")
 
                     If Not clsVariable.isSendSaleDataViaAPI Then
                         ' A TranCode missing here is only logged and that line is skipped. Missing
@@ -1144,8 +1142,8 @@ Public Class POSLinkToComanche
                         tranResult = dtTranList.Select("code = '" & ReplaceSuitableStringForSQL(tranCode) & "'")
 
                         If tranResult.Count = 0 Then
-                            sqlCommand = "Can not find TranList For TransCode (TranCode = " & tranCode & ") "
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Can not find TranList For TransCode (TranCode = " & tranCode & ") "
+                            WriteDataToLogFile(logMessage, " ")
                         End If
 
                         If tranResult.Count > 0 Then
@@ -1154,18 +1152,18 @@ Public Class POSLinkToComanche
                             ' The next tranno is read from the PMS right before each insert.
                             folioTranNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "foliotran", "tranno", True, True)
 
-                            sqlCommand = "Insert Data To FolioTran For Revenue : folioTranNo = " & folioTranNo & ", folioSeq = " & folioSeq
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Insert Data To FolioTran For Revenue : folioTranNo = " & folioTranNo & ", folioSeq = " & folioSeq
+                            WriteDataToLogFile(logMessage, " ")
 
                             If IsDBNull(tranResult(0)("vat_per")) Then tranResult(0)("vat_per") = 0
                             If IsDBNull(tranResult(0)("serv_per")) Then tranResult(0)("serv_per") = 0
                             If IsDBNull(tranResult(0)("additiontaxper")) Then tranResult(0)("additiontaxper") = 0
-                            LinkComancheSQL.CMC_InsertFolioTran(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, defFolio, guestRowID, reservNo, tempHotelDate, rsvnNo, roomNo, guestNo, tranCode, myReceiptHeader, shiftCode, currentTotalPrice, folioSeq, currentTotalPrice, staffName, folioTranNo, displayComment, mappingShiftTime, currentPaymentPrice, currentDiscountPrice, nonGuestRemark, tranResult(0)("description"), tranResult(0)("vat_per"), tranResult(0)("serv_per"), tranResult(0)("caltaxfrom"), dtTransactionDetail.Rows(0)("ReferenceNo"), dtPaymentMapping.Rows(i)("PayTypeCode"), 0, tranResult(0)("taxcalctype"), 0, tranResult(0)("additiontaxper"), tempHotelDate, creditCardNo, outletCode, clsUtilData.POSDBName, dtPaymentMapping.Rows(i)("PaidByName"))
+                            LinkComancheSQL.CMC_InsertFolioTran(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, defFolio, guestRowID, reservNo, tempHotelDate, rsvnNo, roomNo, guestNo, tranCode, myReceiptHeader, shiftCode, currentTotalPrice, folioSeq, currentTotalPrice, staffName, folioTranNo, displayComment, mappingShiftTime, orderRowVATPrice, orderRowServiceCharge, nonGuestRemark, tranResult(0)("description"), tranResult(0)("vat_per"), tranResult(0)("serv_per"), tranResult(0)("caltaxfrom"), dtTransactionDetail.Rows(0)("ReferenceNo"), dtPaymentMapping.Rows(i)("PayTypeCode"), 0, tranResult(0)("taxcalctype"), 0, tranResult(0)("additiontaxper"), tempHotelDate, creditCardNo, outletCode, clsUtilData.POSDBName, dtPaymentMapping.Rows(i)("PaidByName"))
                         End If
                     Else
                         ' API lines are only collected here. Nothing reaches the PMS until the
                         ' send call after the GL and AR steps.
-                        apiSaleInfoData.postFolio.Add(APIToCMC_SendSale_PostFolio_Data.NewPostFolioTran(clsVariable, roomNo, guestNo, tranCode, "", nonGuestRemark, dtPaymentMapping.Rows(i)("PaidByName"), shiftCode, currentTotalPrice, currentPaymentPrice, 0, currentDiscountPrice))
+                        apiSaleInfoData.postFolio.Add(APIToCMC_SendSale_PostFolio_Data.NewPostFolioTran(clsVariable, roomNo, guestNo, tranCode, "", nonGuestRemark, dtPaymentMapping.Rows(i)("PaidByName"), shiftCode, currentTotalPrice, orderRowVATPrice, 0, orderRowServiceCharge))
                     End If
 
                 Next
@@ -1200,11 +1198,11 @@ Public Class POSLinkToComanche
                     ' for being a payment and once more for a void. Example: a sale of 250 posts
                     ' revenue +250 and payment -250; its void posts revenue -250 and payment +250
                     ' under shift code "C".
-                    roomNoAmount = roomNoAmount * -1
+                    paymentAmount = paymentAmount * -1
                     currentVATPrice = currentVATPrice * -1
                     currentService = currentService * -1
 
-                    roomNoAmount = mulValueForVoid * roomNoAmount
+                    paymentAmount = mulValueForVoid * paymentAmount
                     currentVATPrice = mulValueForVoid * currentVATPrice
                     currentService = mulValueForVoid * currentService
 
@@ -1213,23 +1211,23 @@ Public Class POSLinkToComanche
                         tranResult = dtTranList.Select("code = '" & ReplaceSuitableStringForSQL(tranCode) & "'")
 
                         If tranResult.Count = 0 Then
-                            sqlCommand = "Can not find TranList For TransCode For Other Payment TypeID : " & dtPaymentMapping.Rows(i)("PayTypeID") & "  (TranCode = " & tranCode & ") "
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Can not find TranList For TransCode For Other Payment TypeID : " & dtPaymentMapping.Rows(i)("PayTypeID") & "  (TranCode = " & tranCode & ") "
+                            WriteDataToLogFile(logMessage, " ")
                         End If
                         If tranResult.Count > 0 Then
                             paymentFolioTranNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "foliotran", "tranno", True, True)
 
-                            sqlCommand = "Insert Data To FolioTran For Payment : folioTranNo = " & paymentFolioTranNo & ", folioSeq = " & folioSeq
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Insert Data To FolioTran For Payment : folioTranNo = " & paymentFolioTranNo & ", folioSeq = " & folioSeq
+                            WriteDataToLogFile(logMessage, " ")
 
                             If IsDBNull(tranResult(0)("vat_per")) Then tranResult(0)("vat_per") = 0
                             If IsDBNull(tranResult(0)("serv_per")) Then tranResult(0)("serv_per") = 0
                             If IsDBNull(tranResult(0)("additiontaxper")) Then tranResult(0)("additiontaxper") = 0
                             If IsDBNull(tranResult(0)("caltaxfrom")) Then tranResult(0)("caltaxfrom") = 0
-                            LinkComancheSQL.CMC_InsertFolioTran(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, defFolio, guestRowID, reservNo, tempHotelDate, rsvnNo, roomNo, guestNo, tranCode, myReceiptHeader, shiftCode, roomNoAmount, folioSeq, roomNoAmount, staffName, paymentFolioTranNo, displayComment, mappingShiftTime, currentVATPrice, currentService, nonGuestRemark, tranResult(0)("description"), tranResult(0)("vat_per"), tranResult(0)("serv_per"), tranResult(0)("caltaxfrom"), dtTransactionDetail.Rows(0)("ReferenceNo"), dtPaymentMapping.Rows(i)("PayTypeCode"), 0, tranResult(0)("taxcalctype"), 0, tranResult(0)("additiontaxper"), tempHotelDate, creditCardNo, outletCode, clsUtilData.POSDBName, dtPaymentMapping.Rows(i)("PaidByName"))
+                            LinkComancheSQL.CMC_InsertFolioTran(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, defFolio, guestRowID, reservNo, tempHotelDate, rsvnNo, roomNo, guestNo, tranCode, myReceiptHeader, shiftCode, paymentAmount, folioSeq, paymentAmount, staffName, paymentFolioTranNo, displayComment, mappingShiftTime, currentVATPrice, currentService, nonGuestRemark, tranResult(0)("description"), tranResult(0)("vat_per"), tranResult(0)("serv_per"), tranResult(0)("caltaxfrom"), dtTransactionDetail.Rows(0)("ReferenceNo"), dtPaymentMapping.Rows(i)("PayTypeCode"), 0, tranResult(0)("taxcalctype"), 0, tranResult(0)("additiontaxper"), tempHotelDate, creditCardNo, outletCode, clsUtilData.POSDBName, dtPaymentMapping.Rows(i)("PaidByName"))
                         End If
                     Else
-                        apiSaleInfoData.postFolio.Add(APIToCMC_SendSale_PostFolio_Data.NewPostFolioTran(clsVariable, roomNo, guestNo, tranCode, "", nonGuestRemark, dtPaymentMapping.Rows(i)("PaidByName"), shiftCode, roomNoAmount, currentVATPrice, 0, currentService))
+                        apiSaleInfoData.postFolio.Add(APIToCMC_SendSale_PostFolio_Data.NewPostFolioTran(clsVariable, roomNo, guestNo, tranCode, "", nonGuestRemark, dtPaymentMapping.Rows(i)("PaidByName"), shiftCode, paymentAmount, currentVATPrice, 0, currentService))
                         ' -99 marks a payment posted through the API, which gets no PMS tranno.
                         paymentFolioTranNo = -99
                     End If
@@ -1240,22 +1238,21 @@ Public Class POSLinkToComanche
 
                 ' -------------------------------------------Insert Room Info--------------------------------------------------------------------------
                 tempLog = "Insert CMC PMS Payment Room Info"
-                ' tempStartVATRecord is reused here as a flag: 1 for a room-charge payment, 0 for
-                ' a mapped one.
+                ' j is reused here as a flag: 1 for a room-charge payment, 0 for a mapped one.
                 If dummyPayTypeRoom(i) = -1 Then
-                    tempStartVATRecord = 1
+                    j = 1
                 Else
-                    tempStartVATRecord = 0
+                    j = 0
                 End If
 
 
                 ' Room info is stored as absolute values whatever the sign posted. tranCode here
                 ' is the payment's TranCode when a payment line was built, otherwise the last
                 ' order row's TranCode.
-                roomNoAmount = Math.Abs(roomNoAmount)
+                paymentAmount = Math.Abs(paymentAmount)
                 currentVATPrice = Math.Abs(currentVATPrice)
                 currentService = Math.Abs(currentService)
-                LinkComancheSQL.InsertCMCPMSPaymentRoomInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), roomNoAmount, dtPaymentMapping.Rows(i)("PayTypeID"), tempStartVATRecord, tranCode, currentVATPrice, currentService, folioSeq, folioTranNo, paymentFolioTranNo, guestRowID, roomNo)
+                LinkComancheSQL.InsertCMCPMSPaymentRoomInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), paymentAmount, dtPaymentMapping.Rows(i)("PayTypeID"), j, tranCode, currentVATPrice, currentService, folioSeq, folioTranNo, paymentFolioTranNo, guestRowID, roomNo)
 
             Next
             ' Every GL line below uses shift code "P" and the shift's TranCode.
@@ -1304,49 +1301,49 @@ Public Class POSLinkToComanche
 
                         If deptResult.Length > 0 Then
 
-                            For tempStartVATRecord = 0 To deptResult.Length - 1
-                                If IsDBNull(deptResult(tempStartVATRecord)("Minor")) Then deptResult(tempStartVATRecord)("Minor") = ""
-                                If IsDBNull(deptResult(tempStartVATRecord)("MinorName")) Then deptResult(tempStartVATRecord)("MinorName") = ""
+                            For j = 0 To deptResult.Length - 1
+                                If IsDBNull(deptResult(j)("Minor")) Then deptResult(j)("Minor") = ""
+                                If IsDBNull(deptResult(j)("MinorName")) Then deptResult(j)("MinorName") = ""
 
-                                If Trim(deptResult(tempStartVATRecord)("Minor")) <> "" Then
-                                    sqlCommand = "Insert GL Data For ProductDept ( Minor = " & deptResult(tempStartVATRecord)("Minor") & ") "
+                                If Trim(deptResult(j)("Minor")) <> "" Then
+                                    logMessage = "Insert GL Data For ProductDept ( Minor = " & deptResult(j)("Minor") & ") "
 
                                     ' Net is retail minus discount plus service plus VAT. A
                                     ' department with a zero net is skipped.
-                                    totalPriceBeforeVAT = deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT") - deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT") + _
-                                                                    deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT") + deptResult(tempStartVATRecord)("TotalVAT")
+                                    totalPriceBeforeVAT = deptResult(j)("TotalRetailPriceBeforeVAT") - deptResult(j)("DiscountPriceBeforeVAT") + _
+                                                                    deptResult(j)("ServiceChargeBeforeVAT") + deptResult(j)("TotalVAT")
 
                                     If totalPriceBeforeVAT <> 0 Then
-                                        If IsDBNull(deptResult(tempStartVATRecord)("TotalPrice_AccountCode")) Then deptResult(tempStartVATRecord)("TotalPrice_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("DiscountPrice_AccountCode")) Then deptResult(tempStartVATRecord)("DiscountPrice_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("VAT_AccountCode")) Then deptResult(tempStartVATRecord)("VAT_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("Service_AccountCode")) Then deptResult(tempStartVATRecord)("Service_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("TotalPrice_AccountCode")) Then deptResult(j)("TotalPrice_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("DiscountPrice_AccountCode")) Then deptResult(j)("DiscountPrice_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("VAT_AccountCode")) Then deptResult(j)("VAT_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("Service_AccountCode")) Then deptResult(j)("Service_AccountCode") = ""
 
-                                        If Trim(deptResult(tempStartVATRecord)("TotalPrice_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("DiscountPrice_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("VAT_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("Service_AccountCode")) <> "" Then
+                                        If Trim(deptResult(j)("TotalPrice_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("DiscountPrice_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("VAT_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("Service_AccountCode")) <> "" Then
 
-                                            monthSymbol = deptResult(tempStartVATRecord)("Major")
-                                            daySymbol = deptResult(tempStartVATRecord)("Minor")
-                                            glDisplayComment = deptResult(tempStartVATRecord)("MinorName")
+                                            monthSymbol = deptResult(j)("Major")
+                                            daySymbol = deptResult(j)("Minor")
+                                            glDisplayComment = deptResult(j)("MinorName")
 
                                             If Not clsVariable.isSendSaleDataViaAPI Then
                                                 tempLog = "Insert GL Data For ProductDept"
 
                                                 posInfoNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "posinfdetail", "rowids", True, True)
-                                                LinkComancheSQL.CMC_InsertPOSInfoDetail(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, folioTranNo, outletCode, dtShiftMapping.Rows(myShiftIndex)("ShiftCode"), dtTransactionDetail.Rows(0)("ReferenceNo"), monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT"), deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT"), deptResult(tempStartVATRecord)("TotalVAT"), deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT"), deptResult(tempStartVATRecord)("TotalPrice_AccountCode"), deptResult(tempStartVATRecord)("DiscountPrice_AccountCode"), deptResult(tempStartVATRecord)("Service_AccountCode"), deptResult(tempStartVATRecord)("VAT_AccountCode"), staffName, mappingShiftTime, tempSaleDate, shiftCode, posInfoNo, "", 0, "")
+                                                LinkComancheSQL.CMC_InsertPOSInfoDetail(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, folioTranNo, outletCode, dtShiftMapping.Rows(myShiftIndex)("ShiftCode"), dtTransactionDetail.Rows(0)("ReferenceNo"), monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(j)("TotalRetailPriceBeforeVAT"), deptResult(j)("ServiceChargeBeforeVAT"), deptResult(j)("TotalVAT"), deptResult(j)("DiscountPriceBeforeVAT"), deptResult(j)("TotalPrice_AccountCode"), deptResult(j)("DiscountPrice_AccountCode"), deptResult(j)("Service_AccountCode"), deptResult(j)("VAT_AccountCode"), staffName, mappingShiftTime, tempSaleDate, shiftCode, posInfoNo, "", 0, "")
                                             Else
-                                                apiSaleInfoData.postInfdetail.Add(APIToCMC_SendSale_PostInfDetail_Data.NewPostInfDetail(clsVariable, monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT"), deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT"), deptResult(tempStartVATRecord)("TotalVAT"), deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT"), 0, deptResult(tempStartVATRecord)("TotalPrice_AccountCode"), deptResult(tempStartVATRecord)("DiscountPrice_AccountCode"), deptResult(tempStartVATRecord)("Service_AccountCode"), deptResult(tempStartVATRecord)("VAT_AccountCode"), "", shiftCode, ""))
+                                                apiSaleInfoData.postInfdetail.Add(APIToCMC_SendSale_PostInfDetail_Data.NewPostInfDetail(clsVariable, monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(j)("TotalRetailPriceBeforeVAT"), deptResult(j)("ServiceChargeBeforeVAT"), deptResult(j)("TotalVAT"), deptResult(j)("DiscountPriceBeforeVAT"), 0, deptResult(j)("TotalPrice_AccountCode"), deptResult(j)("DiscountPrice_AccountCode"), deptResult(j)("Service_AccountCode"), deptResult(j)("VAT_AccountCode"), "", shiftCode, ""))
                                             End If
 
                                             ' These subtractions change dtGLProdGroup in memory
                                             ' only. They are what makes the group line below carry
                                             ' just the leftover.
-                                            dtGLProdGroup.Rows(i)("TotalRetailPriceBeforeVAT") -= deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("DiscountPriceBeforeVAT") -= deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("ServiceChargeBeforeVAT") -= deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("TotalVAT") -= deptResult(tempStartVATRecord)("TotalVAT")
+                                            dtGLProdGroup.Rows(i)("TotalRetailPriceBeforeVAT") -= deptResult(j)("TotalRetailPriceBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("DiscountPriceBeforeVAT") -= deptResult(j)("DiscountPriceBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("ServiceChargeBeforeVAT") -= deptResult(j)("ServiceChargeBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("TotalVAT") -= deptResult(j)("TotalVAT")
 
                                         End If
                                     End If
@@ -1363,7 +1360,7 @@ Public Class POSLinkToComanche
 
 
                     If totalPriceBeforeVAT <> 0 Then
-                        sqlCommand = "Insert GL Data For ProductGroup ( Major = " & dtGLProdGroup.Rows(i)("Major") & ") "
+                        logMessage = "Insert GL Data For ProductGroup ( Major = " & dtGLProdGroup.Rows(i)("Major") & ") "
 
                         If IsDBNull(dtGLProdGroup.Rows(i)("TotalPrice_AccountCode")) Then dtGLProdGroup.Rows(i)("TotalPrice_AccountCode") = ""
                         If IsDBNull(dtGLProdGroup.Rows(i)("DiscountPrice_AccountCode")) Then dtGLProdGroup.Rows(i)("DiscountPrice_AccountCode") = ""
@@ -1411,11 +1408,11 @@ Public Class POSLinkToComanche
 
                         ' This string is the transfer's transaction reference in the form
                         ' transID|ComputerID, for example 123|4.
-                        sqlCommand_2 = transID & "|" & transComID
+                        arDocNo = transID & "|" & transComID
 
 
-                        sqlCommand = "Insert Data To AR Transfer : AccountNoForAR = " & dtPayTypeMapping.Rows(arPayTypeIndex(i))("AccountNoForAR") & ", folioSeq = " & folioSeq
-                        WriteDataToLogFile(sqlCommand, " ")
+                        logMessage = "Insert Data To AR Transfer : AccountNoForAR = " & dtPayTypeMapping.Rows(arPayTypeIndex(i))("AccountNoForAR") & ", folioSeq = " & folioSeq
+                        WriteDataToLogFile(logMessage, " ")
 
                         ' A blank AR account or one not found is only logged. The transfer is
                         ' still written, with an empty code and description.
@@ -1426,8 +1423,8 @@ Public Class POSLinkToComanche
                         End If
 
                         If dtARAccount.Rows.Count = 0 Then
-                            sqlCommand = "Can not find AR AccountNo For AccountCode = " & dtPayTypeMapping.Rows(arPayTypeIndex(i))("AccountNoForAR") & ") "
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Can not find AR AccountNo For AccountCode = " & dtPayTypeMapping.Rows(arPayTypeIndex(i))("AccountNoForAR") & ") "
+                            WriteDataToLogFile(logMessage, " ")
 
                             arAccountCode = ""
                             arAccountDescription = ""
@@ -1453,32 +1450,32 @@ Public Class POSLinkToComanche
                         selectCondition = "PayDetailID = " & dtPaymentMapping.Rows(i)("PayDetailID")
                         orderResult = dtOrderMajor.Select(selectCondition)
 
-                        Dim vat As Decimal = 0
-                        Dim serviceCharge As Decimal = 0
+                        Dim nonVATAmount As Decimal = 0
+                        Dim vatAmount As Decimal = 0
                         Dim totalPayment As Decimal = 0
 
-                        ' totalPayment sums PayPrice. serviceCharge sums the PayPriceVAT column.
-                        For tempStartVATRecord = 0 To orderResult.Length - 1
-                            totalPayment = totalPayment + orderResult(tempStartVATRecord)("PayPrice")
-                            serviceCharge = serviceCharge + orderResult(tempStartVATRecord)("PayPriceVAT")
+                        ' totalPayment sums PayPrice. vatAmount sums the PayPriceVAT column.
+                        For j = 0 To orderResult.Length - 1
+                            totalPayment = totalPayment + orderResult(j)("PayPrice")
+                            vatAmount = vatAmount + orderResult(j)("PayPriceVAT")
                         Next
 
                         If dtPaymentMapping.Rows(i)("PayTypeID") = 2 Then
                             If IsDBNull(dtPaymentMapping.Rows(i)("CreditCardNo")) Then dtPaymentMapping.Rows(i)("CreditCardNo") = ""
                             creditCardNo = GetStringForCreditCardNoForSendToComanche(dtPaymentMapping.Rows(i)("CreditCardNo"))
                             ' "CC" is sent for pay type 2 and "CT" for every other pay type.
-                            rsvncs = "CC"
+                            arPayType = "CC"
                         Else
                             creditCardNo = ""
-                            rsvncs = "CT"
+                            arPayType = "CT"
                         End If
                         memo = ""
 
                         ' The AR side gets the folio sequence as a positive number, unlike the
                         ' negative one on folio lines.
-                        LinkComancheSQL.CMC_InsertACTransfer(clsVariable.POSDBUtil, clsVariable.POSConn_AR, sqlCommand_2, dtPaymentMapping.Rows(i)("PayDetailID"), tempHotelDate, arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, vat, serviceCharge, totalPayment, memo, arChargeToRoomNo, rsvncs, Math.Abs(folioSeq), creditCardNo)
+                        LinkComancheSQL.CMC_InsertACTransfer(clsVariable.POSDBUtil, clsVariable.POSConn_AR, arDocNo, dtPaymentMapping.Rows(i)("PayDetailID"), tempHotelDate, arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, nonVATAmount, vatAmount, totalPayment, memo, arChargeToRoomNo, arPayType, Math.Abs(folioSeq), creditCardNo)
 
-                        LinkComancheSQL.InsertCMCPMSPaymentARAccountInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), dtPaymentMapping.Rows(i)("Amount"), dtPaymentMapping.Rows(i)("PayTypeID"), arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, vat, serviceCharge, totalPayment, memo, arChargeToRoomNo, rsvncs, Math.Abs(folioSeq), creditCardNo, dtPaymentMapping.Rows(i)("PayDetailID"), sqlCommand_2)
+                        LinkComancheSQL.InsertCMCPMSPaymentARAccountInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), dtPaymentMapping.Rows(i)("Amount"), dtPaymentMapping.Rows(i)("PayTypeID"), arAccountCode, arAccountDescription, arStaffName, myReceiptHeader, nonVATAmount, vatAmount, totalPayment, memo, arChargeToRoomNo, arPayType, Math.Abs(folioSeq), creditCardNo, dtPaymentMapping.Rows(i)("PayDetailID"), arDocNo)
                     End If
                 Next
             End If
@@ -1505,14 +1502,14 @@ Public Class POSLinkToComanche
 
         Catch ex As Exception
             ' tempLog names the last step started, so the message shows which stage threw.
-            sqlCommand = "Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " Failed. : " & tempLog
-            WriteDataToLogFile(sqlCommand, ex.ToString)
+            logMessage = "Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " Failed. : " & tempLog
+            WriteDataToLogFile(logMessage, ex.ToString)
             resultText = tempLog & " : " & ex.ToString
             Return False
         End Try
 
-        sqlCommand = "Finish Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
-        WriteDataToLogFile(sqlCommand, " ")
+        logMessage = "Finish Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
+        WriteDataToLogFile(logMessage, " ")
 
         resultText = ""
         Return True
@@ -1653,7 +1650,7 @@ Public Class POSLinkToComanche
         Dim vatBeforePay As Decimal, serviceChargeBeforePay As Decimal
         Dim dtTransactionDetail As DataTable, dtShiftMapping As DataTable, dtPaymentMapping As DataTable, dtPayTypeMapping As DataTable
         Dim dtGLProdGroup As DataTable, dtGLProdDept As DataTable, dtTemp As DataTable, dtPaidStaff As DataTable
-        Dim currentVATRecord As Integer, tempStartVATRecord As Integer
+        Dim currentVATRecord As Integer, j As Integer
         Dim folioSeq As Integer, posShiftID As Integer, productLevelID As Integer
         Dim folioTranNo As Integer, paymentFolioTranNo As Integer, posInfoNo As Integer, staffName As String
         Dim currentService As Decimal, currentVATPrice As Decimal, currentTotalPrice As Decimal
@@ -1662,15 +1659,15 @@ Public Class POSLinkToComanche
         Dim guestPayType As Boolean
         Dim daySymbol As String, monthSymbol As String, creditCardNo As String, shiftCode As String, outletCode As String
         Dim displayComment As String, glDisplayComment As String, tranCode As String
-        Dim sqlCommand As String, selectCondition As String
+        Dim logMessage As String, selectCondition As String
         Dim guestRowID As Integer, reservNo As Integer, rsvnNo As Integer, roomNo As String, guestNo As Integer, defFolio As Integer
         Dim orderResult() As DataRow, deptResult() As DataRow
         Dim tempLog As String = ""
 
         '-----------------------------------------------------------------------------------------------------------
 
-        sqlCommand = "Start Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
-        WriteDataToLogFile(sqlCommand, "")
+        logMessage = "Start Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
+        WriteDataToLogFile(logMessage, "")
 
 
         '----------------------------Declare Value----------------------------------------------------------------------------
@@ -1683,8 +1680,8 @@ Public Class POSLinkToComanche
 
             tempLog = "Prepare Information Before Insert Data : Calculate Data For Export"
             If Not CalculateDataForExportForOneTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, isFrontTable, resultText) Then
-                sqlCommand = tempLog & " : " & resultText
-                WriteDataToLogFile(sqlCommand, " ")
+                logMessage = tempLog & " : " & resultText
+                WriteDataToLogFile(logMessage, " ")
                 Return False
             End If
 
@@ -1693,8 +1690,8 @@ Public Class POSLinkToComanche
             dtTemp = LinkComancheSQL.GetOtherIncomeTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID)
 
             If dtTransactionDetail.Rows.Count = 0 Then
-                sqlCommand = "Transaction Not Found!!"
-                WriteDataToLogFile(sqlCommand, " ")
+                logMessage = "Transaction Not Found!!"
+                WriteDataToLogFile(logMessage, " ")
                 resultText = ""
                 Return True
             End If
@@ -1751,12 +1748,12 @@ Public Class POSLinkToComanche
                     Case GlobalVariable.paymentType.NonCashLimitAccount
                         dummyPayTypeRoom(i) = -1
                     Case Else
-                        For tempStartVATRecord = 0 To dtPayTypeMapping.Rows.Count - 1
-                            If dtPayTypeMapping.Rows(tempStartVATRecord)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") Then
-                                If dtPayTypeMapping.Rows(tempStartVATRecord)("IsChargeToRoom") = 1 Then
+                        For j = 0 To dtPayTypeMapping.Rows.Count - 1
+                            If dtPayTypeMapping.Rows(j)("PayTypeID") = dtPaymentMapping.Rows(i)("PayTypeID") Then
+                                If dtPayTypeMapping.Rows(j)("IsChargeToRoom") = 1 Then
                                     dummyPayTypeRoom(i) = -1
                                 Else
-                                    dummyPayTypeRoom(i) = tempStartVATRecord
+                                    dummyPayTypeRoom(i) = j
                                 End If
                                 Exit For
                             End If
@@ -1779,16 +1776,16 @@ Public Class POSLinkToComanche
 
 
             If myShiftIndex = -1 Then
-                sqlCommand = "Can not find Shift Mapping for this transaction. (" & Format(tempDate, "HH:mm") & ")"
-                WriteDataToLogFile(sqlCommand, " ")
-                resultText = sqlCommand
+                logMessage = "Can not find Shift Mapping for this transaction. (" & Format(tempDate, "HH:mm") & ")"
+                WriteDataToLogFile(logMessage, " ")
+                resultText = logMessage
                 Return False
             End If
 
             If Not guestPayType Then
-                sqlCommand = "Can not find Payment Mapping for this transaction"
-                WriteDataToLogFile(sqlCommand, "")
-                resultText = sqlCommand
+                logMessage = "Can not find Payment Mapping for this transaction"
+                WriteDataToLogFile(logMessage, "")
+                resultText = logMessage
                 Return False
             End If
 
@@ -1845,7 +1842,7 @@ Public Class POSLinkToComanche
 
             For i = 0 To dtPaymentMapping.Rows.Count - 1
 
-                sqlCommand = "Get Guest/ Room Detail "
+                logMessage = "Get Guest/ Room Detail "
                 If dummyPayTypeRoom(i) = -1 Then
 
                     If IsDBNull(dtPaymentMapping.Rows(i)("CreditCardNo")) Then dtPaymentMapping.Rows(i)("CreditCardNo") = ""
@@ -1870,8 +1867,8 @@ Public Class POSLinkToComanche
                 End If
 
                 If dtActiveGuest.Rows.Count = 0 Then
-                    sqlCommand = "Can not find Guest/ Room information For PayTypeID = " & dtPaymentMapping.Rows(i)("PayDetailID") & " : RoomNo = " & roomNo
-                    WriteDataToLogFile(sqlCommand, " ")
+                    logMessage = "Can not find Guest/ Room information For PayTypeID = " & dtPaymentMapping.Rows(i)("PayDetailID") & " : RoomNo = " & roomNo
+                    WriteDataToLogFile(logMessage, " ")
                     guestRowID = 0
                     reservNo = 0
                     rsvnNo = 0
@@ -1929,8 +1926,8 @@ Public Class POSLinkToComanche
 
                 dtTranList = LinkComancheSQL.CMC_GetTranList(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, tranCode)
                 If dtTranList.Rows.Count = 0 Then
-                    sqlCommand = "Can not find TranList For TransCode (TranCode = " & tranCode & ") "
-                    WriteDataToLogFile(sqlCommand, " ")
+                    logMessage = "Can not find TranList For TransCode (TranCode = " & tranCode & ") "
+                    WriteDataToLogFile(logMessage, " ")
                 End If
 
                 If dummyPayTypeRoom(i) = -1 Then
@@ -1944,8 +1941,8 @@ Public Class POSLinkToComanche
 
                     folioTranNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "foliotran", "tranno", True, True)
 
-                    sqlCommand = "Insert Data To FolioTran For Revenue : folioTranNo = " & folioTranNo & ", folioSeq = " & folioSeq
-                    WriteDataToLogFile(sqlCommand, " ")
+                    logMessage = "Insert Data To FolioTran For Revenue : folioTranNo = " & folioTranNo & ", folioSeq = " & folioSeq
+                    WriteDataToLogFile(logMessage, " ")
 
                     If IsDBNull(dtTranList.Rows(0)("vat_per")) Then dtTranList.Rows(0)("vat_per") = 0
                     If IsDBNull(dtTranList.Rows(0)("serv_per")) Then dtTranList.Rows(0)("serv_per") = 0
@@ -1963,8 +1960,8 @@ Public Class POSLinkToComanche
 
                         dtTranList = LinkComancheSQL.CMC_GetTranList(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, tranCode)
                         If dtTranList.Rows.Count = 0 Then
-                            sqlCommand = "Can not find TranList For TransCode For Other Payment TypeID : " & dtPaymentMapping.Rows(i)("PayTypeID") & "  (TranCode = " & tranCode & ") "
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Can not find TranList For TransCode For Other Payment TypeID : " & dtPaymentMapping.Rows(i)("PayTypeID") & "  (TranCode = " & tranCode & ") "
+                            WriteDataToLogFile(logMessage, " ")
                         End If
 
                         If dtTranList.Rows.Count > 0 Then
@@ -1974,8 +1971,8 @@ Public Class POSLinkToComanche
 
                             paymentFolioTranNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "foliotran", "tranno", True, True)
 
-                            sqlCommand = "Insert Data To FolioTran For Payment : folioTranNo = " & paymentFolioTranNo & ", folioSeq = " & folioSeq
-                            WriteDataToLogFile(sqlCommand, " ")
+                            logMessage = "Insert Data To FolioTran For Payment : folioTranNo = " & paymentFolioTranNo & ", folioSeq = " & folioSeq
+                            WriteDataToLogFile(logMessage, " ")
 
                             If IsDBNull(dtTranList.Rows(0)("vat_per")) Then dtTranList.Rows(0)("vat_per") = 0
                             If IsDBNull(dtTranList.Rows(0)("serv_per")) Then dtTranList.Rows(0)("serv_per") = 0
@@ -1990,16 +1987,16 @@ Public Class POSLinkToComanche
                 ' -------------------------------------------Insert Room Info--------------------------------------------------------------------------
                 tempLog = "Insert CMC PMS Payment Room Info"
                 If dummyPayTypeRoom(i) = -1 Then
-                    tempStartVATRecord = 1
+                    j = 1
                 Else
-                    tempStartVATRecord = 0
+                    j = 0
                 End If
 
                 currentTotalPrice = Math.Abs(currentTotalPrice)
                 currentVATPrice = Math.Abs(currentVATPrice)
                 currentService = Math.Abs(currentService)
 
-                LinkComancheSQL.InsertCMCPMSPaymentRoomInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), currentTotalPrice, dtPaymentMapping.Rows(i)("PayTypeID"), tempStartVATRecord, tranCode, currentVATPrice, currentService, folioSeq, folioTranNo, paymentFolioTranNo, guestRowID, roomNo)
+                LinkComancheSQL.InsertCMCPMSPaymentRoomInfo(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dtTransactionDetail.Rows(0)("ShopID"), tempSaleDate, dtPaymentMapping.Rows(i)("PayDetailID"), currentTotalPrice, dtPaymentMapping.Rows(i)("PayTypeID"), j, tranCode, currentVATPrice, currentService, folioSeq, folioTranNo, paymentFolioTranNo, guestRowID, roomNo)
             Next
 
 
@@ -2035,41 +2032,41 @@ Public Class POSLinkToComanche
 
                         If deptResult.Length > 0 Then
 
-                            For tempStartVATRecord = 0 To deptResult.Length - 1
-                                If IsDBNull(deptResult(tempStartVATRecord)("Minor")) Then deptResult(tempStartVATRecord)("Minor") = ""
-                                If IsDBNull(deptResult(tempStartVATRecord)("MinorName")) Then deptResult(tempStartVATRecord)("MinorName") = ""
+                            For j = 0 To deptResult.Length - 1
+                                If IsDBNull(deptResult(j)("Minor")) Then deptResult(j)("Minor") = ""
+                                If IsDBNull(deptResult(j)("MinorName")) Then deptResult(j)("MinorName") = ""
 
-                                If Trim(deptResult(tempStartVATRecord)("Minor")) <> "" Then
-                                    sqlCommand = "Insert GL Data For ProductDept ( Minor = " & deptResult(tempStartVATRecord)("Minor") & ") "
+                                If Trim(deptResult(j)("Minor")) <> "" Then
+                                    logMessage = "Insert GL Data For ProductDept ( Minor = " & deptResult(j)("Minor") & ") "
 
-                                    totalPriceBeforeVAT = deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT") - deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT") + _
-                                                                    deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT") + deptResult(tempStartVATRecord)("TotalVAT")
+                                    totalPriceBeforeVAT = deptResult(j)("TotalRetailPriceBeforeVAT") - deptResult(j)("DiscountPriceBeforeVAT") + _
+                                                                    deptResult(j)("ServiceChargeBeforeVAT") + deptResult(j)("TotalVAT")
 
 
                                     If totalPriceBeforeVAT <> 0 Then
-                                        If IsDBNull(deptResult(tempStartVATRecord)("TotalPrice_AccountCode")) Then deptResult(tempStartVATRecord)("TotalPrice_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("DiscountPrice_AccountCode")) Then deptResult(tempStartVATRecord)("DiscountPrice_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("VAT_AccountCode")) Then deptResult(tempStartVATRecord)("VAT_AccountCode") = ""
-                                        If IsDBNull(deptResult(tempStartVATRecord)("Service_AccountCode")) Then deptResult(tempStartVATRecord)("Service_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("TotalPrice_AccountCode")) Then deptResult(j)("TotalPrice_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("DiscountPrice_AccountCode")) Then deptResult(j)("DiscountPrice_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("VAT_AccountCode")) Then deptResult(j)("VAT_AccountCode") = ""
+                                        If IsDBNull(deptResult(j)("Service_AccountCode")) Then deptResult(j)("Service_AccountCode") = ""
 
-                                        If Trim(deptResult(tempStartVATRecord)("TotalPrice_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("DiscountPrice_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("VAT_AccountCode")) <> "" Or _
-                                            Trim(deptResult(tempStartVATRecord)("Service_AccountCode")) <> "" Then
+                                        If Trim(deptResult(j)("TotalPrice_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("DiscountPrice_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("VAT_AccountCode")) <> "" Or _
+                                            Trim(deptResult(j)("Service_AccountCode")) <> "" Then
 
-                                            monthSymbol = deptResult(tempStartVATRecord)("Major")
-                                            daySymbol = deptResult(tempStartVATRecord)("Minor")
-                                            glDisplayComment = deptResult(tempStartVATRecord)("MinorName")
+                                            monthSymbol = deptResult(j)("Major")
+                                            daySymbol = deptResult(j)("Minor")
+                                            glDisplayComment = deptResult(j)("MinorName")
 
                                             tempLog = "Insert GL Data For ProductDept"
 
                                             posInfoNo = LinkComancheSQL.CMC_GetMaxRunningNo(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, "posinfdetail", "rowids", True, True)
-                                            LinkComancheSQL.CMC_InsertPOSInfoDetail(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, folioTranNo, outletCode, dtShiftMapping.Rows(myShiftIndex)("ShiftCode"), dtTransactionDetail.Rows(0)("ReferenceNo"), monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT"), deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT"), deptResult(tempStartVATRecord)("TotalVAT"), deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT"), deptResult(tempStartVATRecord)("TotalPrice_AccountCode"), deptResult(tempStartVATRecord)("DiscountPrice_AccountCode"), deptResult(tempStartVATRecord)("VAT_AccountCode"), deptResult(tempStartVATRecord)("Service_AccountCode"), staffName, mappingShiftTime, tempSaleDate, shiftCode, posInfoNo, "", 0, 0)
+                                            LinkComancheSQL.CMC_InsertPOSInfoDetail(clsVariable.POSDBUtil, clsVariable.POSConn_Commanche, folioTranNo, outletCode, dtShiftMapping.Rows(myShiftIndex)("ShiftCode"), dtTransactionDetail.Rows(0)("ReferenceNo"), monthSymbol, daySymbol, tranCode, glDisplayComment, deptResult(j)("TotalRetailPriceBeforeVAT"), deptResult(j)("ServiceChargeBeforeVAT"), deptResult(j)("TotalVAT"), deptResult(j)("DiscountPriceBeforeVAT"), deptResult(j)("TotalPrice_AccountCode"), deptResult(j)("DiscountPrice_AccountCode"), deptResult(j)("VAT_AccountCode"), deptResult(j)("Service_AccountCode"), staffName, mappingShiftTime, tempSaleDate, shiftCode, posInfoNo, "", 0, 0)
 
-                                            dtGLProdGroup.Rows(i)("TotalRetailPriceBeforeVAT") -= deptResult(tempStartVATRecord)("TotalRetailPriceBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("DiscountPriceBeforeVAT") -= deptResult(tempStartVATRecord)("DiscountPriceBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("ServiceChargeBeforeVAT") -= deptResult(tempStartVATRecord)("ServiceChargeBeforeVAT")
-                                            dtGLProdGroup.Rows(i)("TotalVAT") -= deptResult(tempStartVATRecord)("TotalVAT")
+                                            dtGLProdGroup.Rows(i)("TotalRetailPriceBeforeVAT") -= deptResult(j)("TotalRetailPriceBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("DiscountPriceBeforeVAT") -= deptResult(j)("DiscountPriceBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("ServiceChargeBeforeVAT") -= deptResult(j)("ServiceChargeBeforeVAT")
+                                            dtGLProdGroup.Rows(i)("TotalVAT") -= deptResult(j)("TotalVAT")
 
                                         End If
                                     End If
@@ -2084,7 +2081,7 @@ Public Class POSLinkToComanche
 
 
                     If totalPriceBeforeVAT <> 0 Then
-                        sqlCommand = "Insert GL Data For ProductGroup ( Major = " & dtGLProdGroup.Rows(i)("Major") & ") "
+                        logMessage = "Insert GL Data For ProductGroup ( Major = " & dtGLProdGroup.Rows(i)("Major") & ") "
 
                         If IsDBNull(dtGLProdGroup.Rows(i)("TotalPrice_AccountCode")) Then dtGLProdGroup.Rows(i)("TotalPrice_AccountCode") = ""
                         If IsDBNull(dtGLProdGroup.Rows(i)("DiscountPrice_AccountCode")) Then dtGLProdGroup.Rows(i)("DiscountPrice_AccountCode") = ""
@@ -2122,14 +2119,14 @@ Public Class POSLinkToComanche
 
 
         Catch ex As Exception
-            sqlCommand = "Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " Failed. : " & tempLog
-            WriteDataToLogFile(sqlCommand, ex.ToString)
+            logMessage = "Send Data For TransactionID = " & transID & ", ComputerID = " & transComID & " Failed. : " & tempLog
+            WriteDataToLogFile(logMessage, ex.ToString)
             resultText = tempLog & " : " & ex.ToString
             Return False
         End Try
 
-        sqlCommand = "Finish Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
-        WriteDataToLogFile(sqlCommand, " ")
+        logMessage = "Finish Send Data For TransactionID = " & transID & ", ComputerID = " & transComID
+        WriteDataToLogFile(logMessage, " ")
 
         resultText = ""
         Return True
