@@ -23,28 +23,28 @@ Module ExportUsageStockToTextFile
 
         ' With no setting rows, or a null or empty delimiter, "|" is used. The delimiter is never
         ' empty, which ReplaceDelimeterInString relies on.
-        Dim CommaCharacter As String = "|"
+        Dim delimeter As String = "|"
         Dim strSaleDate As String
         Dim processDate As Date
 
         ' The invariant culture keeps dd_MM_yyyy and dd/MM/yyyy fixed whatever the machine locale.
-        Dim currentCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        Dim invariantCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         Dim dtSetting As DataTable = LinkComancheSQL.GetPMSCMCSetting(dbUtil, objCnn)
         If dtSetting.Rows.Count = 0 Then
-            CommaCharacter = ""
+            delimeter = ""
         Else
             If IsDBNull(dtSetting.Rows(0).Item("DelimeterForExportUsageStockTextFile")) Then
                 dtSetting.Rows(0).Item("DelimeterForExportUsageStockTextFile") = ""
             End If
-            CommaCharacter = CType(dtSetting.Rows(0).Item("DelimeterForExportUsageStockTextFile"), String)
+            delimeter = CType(dtSetting.Rows(0).Item("DelimeterForExportUsageStockTextFile"), String)
         End If
-        If CommaCharacter = "" Then
-            CommaCharacter = "|"
+        If delimeter = "" Then
+            delimeter = "|"
         End If
         Dim strMsgAlert As String = "Start Export UsageStock Material"
         Dim shopCode As String = POSUtilSQL.GetShopCode(dbUtil, objCnn, shopID)
-        Dim fileName As String = "UsageStock" & shopCode & "_" & saleDate.ToString("dd_MM_yyyy", currentCulture) & ".csv"
-        Dim sqlResult As String = "Usage Stock For ShopID = " & shopID & ", SaleDate = " & saleDate.ToString("dd/MM/yyyy", currentCulture) & ", File Name : " & fileName
+        Dim fileName As String = "UsageStock" & shopCode & "_" & saleDate.ToString("dd_MM_yyyy", invariantCulture) & ".csv"
+        Dim sqlResult As String = "Usage Stock For ShopID = " & shopID & ", SaleDate = " & saleDate.ToString("dd/MM/yyyy", invariantCulture) & ", File Name : " & fileName
         WriteDataToLogFile(sqlResult, "")
         Dim sr As System.IO.StreamWriter = Nothing
         Try
@@ -66,38 +66,38 @@ Module ExportUsageStockToTextFile
 
             strMsgAlert = "Write Data To Text File"
             Dim arrGroupHeader() As String = {}
-            Dim rowNsGroup As Integer
-            For rowNsGroup = 0 To dtSetting.Rows.Count - 1
+            Dim headerIndex As Integer
+            For headerIndex = 0 To dtSetting.Rows.Count - 1
                 ReDim Preserve arrGroupHeader(arrGroupHeader.Length)
-                arrGroupHeader(arrGroupHeader.Length - 1) = CType(dtSetting.Rows(rowNsGroup).Item("GroupHeader"), String)
+                arrGroupHeader(arrGroupHeader.Length - 1) = CType(dtSetting.Rows(headerIndex).Item("GroupHeader"), String)
             Next
 
-            Dim sHeadline As String = CreateStringForExportUsageStockMaterail(CommaCharacter, "Date", "ShopCode", "MaterialCode", "MaterialName", "UnitSmallName", arrGroupHeader)
+            Dim sLine As String = CreateStringForExportUsageStockMaterail(delimeter, "Date", "ShopCode", "MaterialCode", "MaterialName", "UnitSmallName", arrGroupHeader)
 
-            sr.WriteLine(sHeadline)
+            sr.WriteLine(sLine)
 
-            Dim NsPos As Integer
-            Dim rdPos As Integer
-            For rdPos = 0 To dtUsageStockMaterial.Rows.Count - 1
+            Dim groupIndex As Integer
+            Dim rowIndex As Integer
+            For rowIndex = 0 To dtUsageStockMaterial.Rows.Count - 1
                 ' Rows already taken into an earlier line are marked 1 and skipped. Only the first
                 ' row per material and group is taken. A second one stays 0 and later gives its
                 ' own line.
-                If dtUsageStockMaterial.Rows(rdPos).Item("AlreadyProcess") = 0 Then
+                If dtUsageStockMaterial.Rows(rowIndex).Item("AlreadyProcess") = 0 Then
 
                     Dim arrUsageStockAmount() As Decimal = {}
-                    For NsPos = 0 To dtSetting.Rows.Count - 1
-                        sqlResult = "MaterialID = " & dtUsageStockMaterial.Rows(rdPos).Item("MaterialID") & _
-                                           " AND DocumentTypeGroupID = " & dtSetting.Rows(NsPos).Item("DocumentTypeGroupID") & _
+                    For groupIndex = 0 To dtSetting.Rows.Count - 1
+                        sqlResult = "MaterialID = " & dtUsageStockMaterial.Rows(rowIndex).Item("MaterialID") & _
+                                           " AND DocumentTypeGroupID = " & dtSetting.Rows(groupIndex).Item("DocumentTypeGroupID") & _
                                            " AND AlreadyProcess = 0 "
 
                         Dim arrUsageStock() As DataRow = dtUsageStockMaterial.Select(sqlResult)
                         ' There is one slot per group at the same index as the header. A group
                         ' with no row gets 0.
-                        ReDim Preserve arrUsageStockAmount(NsPos)
+                        ReDim Preserve arrUsageStockAmount(groupIndex)
                         If arrUsageStock.Length = 0 Then
-                            arrUsageStockAmount(NsPos) = 0
+                            arrUsageStockAmount(groupIndex) = 0
                         Else
-                            arrUsageStockAmount(NsPos) = CType(arrUsageStock(0).Item("UsageSmallAmount"), Decimal)
+                            arrUsageStockAmount(groupIndex) = CType(arrUsageStock(0).Item("UsageSmallAmount"), Decimal)
                             arrUsageStock(0).Item("AlreadyProcess") = 1
                         End If
                     Next
@@ -105,21 +105,21 @@ Module ExportUsageStockToTextFile
                     ' With no groups this array is empty and the line has only the five fixed
                     ' fields.
                     Dim arrGroupAmount(arrUsageStockAmount.Length - 1) As String
-                    For NsPos = 0 To arrUsageStockAmount.Length - 1
+                    For groupIndex = 0 To arrUsageStockAmount.Length - 1
                         ' The sign is dropped. "#.00" gives 12.5 -> "12.50", 0.5 -> ".50", 0 ->
                         ' ".00", using the current culture's decimal separator.
-                        arrGroupAmount(NsPos) = Format(Math.Abs(arrUsageStockAmount(NsPos)), "#.00")
+                        arrGroupAmount(groupIndex) = Format(Math.Abs(arrUsageStockAmount(groupIndex)), "#.00")
                     Next
 
                     ' The date comes from each row's DocumentDate, not from saleDate.
-                    processDate = CType(dtUsageStockMaterial.Rows(rdPos).Item("DocumentDate"), Date)
-                    strSaleDate = processDate.ToString("dd/MM/yyyy", currentCulture)
+                    processDate = CType(dtUsageStockMaterial.Rows(rowIndex).Item("DocumentDate"), Date)
+                    strSaleDate = processDate.ToString("dd/MM/yyyy", invariantCulture)
 
-                    sHeadline = CreateStringForExportUsageStockMaterail(CommaCharacter, strSaleDate, shopCode, CType(dtUsageStockMaterial.Rows(rdPos).Item("MaterialCode"), String), _
-                                                                        CType(dtUsageStockMaterial.Rows(rdPos).Item("MaterialName"), String), _
-                                                                        CType(dtUsageStockMaterial.Rows(rdPos).Item("UnitSmallName"), String), arrGroupAmount)
+                    sLine = CreateStringForExportUsageStockMaterail(delimeter, strSaleDate, shopCode, CType(dtUsageStockMaterial.Rows(rowIndex).Item("MaterialCode"), String), _
+                                                                        CType(dtUsageStockMaterial.Rows(rowIndex).Item("MaterialName"), String), _
+                                                                        CType(dtUsageStockMaterial.Rows(rowIndex).Item("UnitSmallName"), String), arrGroupAmount)
 
-                    sr.WriteLine(sHeadline)
+                    sr.WriteLine(sLine)
                 End If
             Next
 
@@ -145,19 +145,19 @@ Module ExportUsageStockToTextFile
     Private Function CreateStringForExportUsageStockMaterail(ByVal delimeter As String, ByVal strSaleDate As String, ByVal strShopCode As String, _
                                          ByVal strMaterialCode As String, ByVal strMaterialName As String, ByVal strUnitSmallName As String, _
                                          ByVal usageAmount() As String) As String
-        Dim sHeadline As String
+        Dim sLine As String
 
-        sHeadline = ReplaceDelimeterInString(strSaleDate, delimeter) & delimeter & _
+        sLine = ReplaceDelimeterInString(strSaleDate, delimeter) & delimeter & _
                     ReplaceDelimeterInString(strShopCode, delimeter) & delimeter & _
                     ReplaceDelimeterInString(strMaterialCode, delimeter) & delimeter & _
                     ReplaceDelimeterInString(strMaterialName, delimeter) & delimeter & _
                     ReplaceDelimeterInString(strUnitSmallName, delimeter)
 
-        Dim NsPos As Integer
-        For NsPos = 0 To usageAmount.Length - 1
-            sHeadline = sHeadline & delimeter & ReplaceDelimeterInString(usageAmount(NsPos), delimeter)
+        Dim groupIndex As Integer
+        For groupIndex = 0 To usageAmount.Length - 1
+            sLine = sLine & delimeter & ReplaceDelimeterInString(usageAmount(groupIndex), delimeter)
         Next
-        Return sHeadline
+        Return sLine
     End Function
 
     Private Function ReplaceDelimeterInString(ByVal originalString As String, ByVal delimeter As String) As String
